@@ -1,0 +1,13 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
+Partial Public Class frmSettings
+    Inherits System.Windows.Forms.Form
+
+    Private m_strDefaultJobUID As String
+
+    ''' <summary>
+    ''' Designer container for non-control components; it stays Nothing when the designer has added
+    ''' none.
+    ''' </summary>
+    Private components As System.ComponentModel.IContainer
+
+End Class
