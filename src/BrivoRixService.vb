@@ -42,7 +42,7 @@ Public Class BrivoRixService
     End Sub
 
     Public Sub LoadConfigurations()
-        m_strLogFolder = g_AppSettings.LoggingFolder()
+        m_strLogFolder = g_AppSettings.LoggingFolder
         ' Ensures the log folder exists before any log file is written there.
         clsMethods.CheckDir(m_strLogFolder)
         m_intScheduleIntervalInSecond = g_AppSettings.ScheduleIntervalInSecond

@@ -341,7 +341,7 @@ Partial Friend NotInheritable Class clsDbSMSalesInvoice
 #Region " Fill "
 	''' <summary>The Fill method fills the provided dataset with all rows from table "SalesInvoice".</summary>
 	''' <date> 09 Jun 2009 9:43 AM</date>
-	Friend Shared Sub Fill(ByVal dsDataSet As DataSet)
+	Friend Overloads Shared Sub Fill(ByVal dsDataSet As DataSet)
 		' Fill appends to whatever the caller's dataset already holds. Rows already in the
 		' SalesInvoice table are refreshed by key only when that table has a primary key;
 		' otherwise they are added again.
@@ -390,7 +390,7 @@ Partial Friend NotInheritable Class clsDbSMSalesInvoice
 #Region " FillSort "
 	''' <summary>The FillSort  method fills the provided dataset with all rows from table "SalesInvoice".</summary>
 	''' <date> 09 Jun 2009 9:43 AM</date>
-	Friend Shared Sub FillSort(ByVal dsDataSet As DataSet, ByVal strOrderBy As String)
+	Friend Overloads Shared Sub FillSort(ByVal dsDataSet As DataSet, ByVal strOrderBy As String)
 		Try
 			' The sort text is checked before anything else, so a rejected expression never
 			' opens a connection.
@@ -433,7 +433,7 @@ Partial Friend NotInheritable Class clsDbSMSalesInvoice
 #Region " Fill From Params"
 	''' <summary>Fills the provided dataset with table "SalesInvoice" whose data matches the aspParams</summary>
 	''' <date> 09 Jun 2009 9:43 AM</date>
-	Friend Shared Sub Fill(ByVal dsDataSet As DataSet, ByVal ParamArray aspParams() As SqlParameter)
+	Friend Overloads Shared Sub Fill(ByVal dsDataSet As DataSet, ByVal ParamArray aspParams() As SqlParameter)
 		Try
 			' The WHERE clauses are built before the connection is opened, so a badly named
 			' parameter fails without a round trip to the server.
@@ -487,7 +487,7 @@ Partial Friend NotInheritable Class clsDbSMSalesInvoice
 #Region " FillSort From Params"
 	''' <summary>Fills and sorts the provided dataset with table "SalesInvoice" whose data matches the aspParams</summary>
 	''' <date> 09 Jun 2009 9:43 AM</date>
-	Friend Shared Sub FillSort(ByVal dsDataSet As DataSet, ByVal strOrderBy As String, ByVal ParamArray aspParams() As SqlParameter)
+	Friend Overloads Shared Sub FillSort(ByVal dsDataSet As DataSet, ByVal strOrderBy As String, ByVal ParamArray aspParams() As SqlParameter)
 		Try
 			Dim lstrWhereClauses As New List(Of String)
 			' Define the sql command to get all table rows.

@@ -8,7 +8,7 @@ Partial Friend NotInheritable Class clsDbSMCustomer
   ''' Deletes Customer rows matching every given parameter, each parameter name used as its column
   ''' name. With no parameters no WHERE clause is added, so every Customer row is deleted.
   ''' </summary>
-  Friend Shared Sub Delete(ByVal scConnection As SqlConnection,
+  Friend Overloads Shared Sub Delete(ByVal scConnection As SqlConnection,
                            ByVal ParamArray aspParams() As SqlParameter)
     Try
       '----- Compose SQL Command Text
@@ -49,7 +49,7 @@ Partial Friend NotInheritable Class clsDbSMCustomer
   ''' Deletes the one customer with this ID inside the given transaction. An ID with no row deletes
   ''' nothing and raises no error.
   ''' </summary>
-  Friend Shared Sub Delete(ByVal scConnection As SqlConnection,
+  Friend Overloads Shared Sub Delete(ByVal scConnection As SqlConnection,
                            ByVal stTransaction As SqlTransaction,
                            ByVal intCustomerID As Integer
   )
@@ -74,7 +74,7 @@ Partial Friend NotInheritable Class clsDbSMCustomer
   ''' Same column-matched delete as the first overload, run inside the given transaction. That must
   ''' be the connection's pending transaction when it has one.
   ''' </summary>
-  Friend Shared Sub Delete(ByVal scConnection As SqlConnection,
+  Friend Overloads Shared Sub Delete(ByVal scConnection As SqlConnection,
                            ByVal stTransaction As SqlTransaction,
                            ByVal ParamArray aspParams() As SqlParameter)
     Try

@@ -267,7 +267,7 @@ Partial Friend NotInheritable Class clsDbSMCustomer
 	''' opens its own connection from g_strConnectionStringBrivoRix, so it never runs inside a
 	''' caller's transaction.
 	''' </summary>
-	Friend Shared Sub Fill(ByVal dsDataSet As DataSet)
+	Friend Overloads Shared Sub Fill(ByVal dsDataSet As DataSet)
         Try
             'generate TSQL statement
             Dim strSQL$ = "SELECT [CustomerID], [Name], [CustomerTypeID], [UpdatedOn], [UpdatedBy], [CreatedOn], [CreatedBy], [Version], [System], [ExternalReference], [CurrencyID], [TaxCodeID], [PaymentTermsID], [EDIFileFormat], [EDIReference], [EDIEMail], [EDISubjectHeaderSuffix] FROM [Customer]"
@@ -300,7 +300,7 @@ Partial Friend NotInheritable Class clsDbSMCustomer
     ''' the sort text is checked before the connection opens, so a bad ORDER BY fails without
     ''' touching the database.
     ''' </summary>
-    Friend Shared Sub FillSort(ByVal dsDataSet As DataSet, ByVal strOrderBy As String)
+    Friend Overloads Shared Sub FillSort(ByVal dsDataSet As DataSet, ByVal strOrderBy As String)
         Try
             'generate TSQL statement
             Dim strSQL$ = "SELECT [CustomerID], [Name], [CustomerTypeID], [UpdatedOn], [UpdatedBy], [CreatedOn], [CreatedBy], [Version], [System], [ExternalReference], [CurrencyID], [TaxCodeID], [PaymentTermsID], [EDIFileFormat], [EDIReference], [EDIEMail], [EDISubjectHeaderSuffix] FROM [Customer] ORDER BY " & CheckCustomerOrderBy(strOrderBy)
@@ -330,7 +330,7 @@ Partial Friend NotInheritable Class clsDbSMCustomer
 	''' <summary>
 	''' exact-match filter on its own connection; no parameters loads the whole table.
 	''' </summary>
-	Friend Shared Sub Fill(ByVal dsDataSet As DataSet, ByVal ParamArray aspParams() As SqlParameter)
+	Friend Overloads Shared Sub Fill(ByVal dsDataSet As DataSet, ByVal ParamArray aspParams() As SqlParameter)
         Try
             'load SQL command
             Dim strSQL$ = "SELECT [CustomerID], [Name], [CustomerTypeID], [UpdatedOn], [UpdatedBy], [CreatedOn], [CreatedBy], [Version], [System], [ExternalReference], [CurrencyID], [TaxCodeID], [PaymentTermsID], [EDIFileFormat], [EDIReference], [EDIEMail], [EDISubjectHeaderSuffix] FROM [Customer]"
@@ -374,7 +374,7 @@ Partial Friend NotInheritable Class clsDbSMCustomer
 	''' <summary>
 	''' WHERE is built first and ORDER BY appended after it, matching the order SQL requires.
 	''' </summary>
-	Friend Shared Sub FillSort(ByVal dsDataSet As DataSet, ByVal strOrderBy As String, ByVal ParamArray aspParams() As SqlParameter)
+	Friend Overloads Shared Sub FillSort(ByVal dsDataSet As DataSet, ByVal strOrderBy As String, ByVal ParamArray aspParams() As SqlParameter)
         Try
             'load SQL command
             Dim strSQL$ = "SELECT [CustomerID], [Name], [CustomerTypeID], [UpdatedOn], [UpdatedBy], [CreatedOn], [CreatedBy], [Version], [System], [ExternalReference], [CurrencyID], [TaxCodeID], [PaymentTermsID], [EDIFileFormat], [EDIReference], [EDIEMail], [EDISubjectHeaderSuffix] FROM [Customer]"
@@ -418,7 +418,7 @@ Partial Friend NotInheritable Class clsDbSMCustomer
 	''' <summary>
 	''' String values use LIKE with wildcards, other values use "=", on a connection opened here.
 	''' </summary>
-	Friend Shared Sub FillLike(ByVal dsDataSet As DataSet, ByVal ParamArray aspParams() As SqlParameter)
+	Friend Overloads Shared Sub FillLike(ByVal dsDataSet As DataSet, ByVal ParamArray aspParams() As SqlParameter)
         Try
             'load SQL command
             Dim strSQL$ = "SELECT [CustomerID], [Name], [CustomerTypeID], [UpdatedOn], [UpdatedBy], [CreatedOn], [CreatedBy], [Version], [System], [ExternalReference], [CurrencyID], [TaxCodeID], [PaymentTermsID], [EDIFileFormat], [EDIReference], [EDIEMail], [EDISubjectHeaderSuffix] FROM [Customer]"
@@ -465,7 +465,7 @@ Partial Friend NotInheritable Class clsDbSMCustomer
 	''' combines the LIKE filter with a validated ORDER BY; with no parameters it returns every row
 	''' sorted.
 	''' </summary>
-	Friend Shared Sub FillLikeSort(ByVal dsDataSet As DataSet, ByVal strOrderBy As String, ByVal ParamArray aspParams() As SqlParameter)
+	Friend Overloads Shared Sub FillLikeSort(ByVal dsDataSet As DataSet, ByVal strOrderBy As String, ByVal ParamArray aspParams() As SqlParameter)
         Try
             'load SQL command
             Dim strSQL$ = "SELECT [CustomerID], [Name], [CustomerTypeID], [UpdatedOn], [UpdatedBy], [CreatedOn], [CreatedBy], [Version], [System], [ExternalReference], [CurrencyID], [TaxCodeID], [PaymentTermsID], [EDIFileFormat], [EDIReference], [EDIEMail], [EDISubjectHeaderSuffix] FROM [Customer]"
@@ -514,7 +514,7 @@ Partial Friend NotInheritable Class clsDbSMCustomer
 	''' <summary>
 	''' adds at most the rows with this ID to the caller's Customer table; existing rows stay there.
 	''' </summary>
-	Friend Shared Sub Fill(ByVal dsDataSet As DataSet, ByVal intCustomerID As Integer)
+	Friend Overloads Shared Sub Fill(ByVal dsDataSet As DataSet, ByVal intCustomerID As Integer)
 
         Try
             'generate TSQL statement
@@ -543,7 +543,7 @@ Partial Friend NotInheritable Class clsDbSMCustomer
     ''' <summary>
     ''' ORDER BY is checked even though the filter is by ID; a blank sort still throws.
     ''' </summary>
-    Friend Shared Sub FillSort(ByVal dsDataSet As DataSet, ByVal strOrderBy As String, ByVal intCustomerID As Integer)
+    Friend Overloads Shared Sub FillSort(ByVal dsDataSet As DataSet, ByVal strOrderBy As String, ByVal intCustomerID As Integer)
 
         Try
             'generate TSQL statement
@@ -573,7 +573,7 @@ Partial Friend NotInheritable Class clsDbSMCustomer
     ''' uses the caller's connection with no transaction; if that connection has an open local
     ''' transaction, SqlCommand refuses to run, so use an overload that accepts the transaction.
     ''' </summary>
-    Friend Shared Sub Fill(ByVal dsDataSet As DataSet, ByVal scConnection As SqlConnection)
+    Friend Overloads Shared Sub Fill(ByVal dsDataSet As DataSet, ByVal scConnection As SqlConnection)
 
         Try
             'generate TSQL statement

@@ -158,7 +158,7 @@ Partial Friend NotInheritable Class clsDbSMSalesInvoice
     ''' Reads the rows whose SalesInvoiceID equals intSalesInvoiceID. If nothing matches, no rows
     ''' are added and no error is raised.
     ''' </summary>
-    Friend Shared Sub Fill(ByVal dsDataSet As DataSet, _
+    Friend Overloads Shared Sub Fill(ByVal dsDataSet As DataSet, _
                             ByVal scConnection As SqlConnection, _
                             ByVal stTransaction As SqlTransaction, _
                             ByVal intSalesInvoiceID As Int32)

@@ -155,7 +155,7 @@ Partial Friend NotInheritable Class clsDbSMSalesInvoice
   #Region " Insert specified record "
 
   '---------------------------------------------------------
-  Friend Overloads Shared Function Insert( _
+  Friend Shared Function Insert( _
       ByVal scConnection As SqlConnection, _
       ByVal stTransaction As SqlTransaction, _
       ByVal strName As String, _

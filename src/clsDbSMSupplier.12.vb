@@ -565,19 +565,6 @@ Partial Friend NotInheritable Class clsDbSMSupplier
 
 #End Region
 
-    ' Allows only column names, brackets, dots, commas, spaces and sort keywords in an ORDER BY clause.
-    Private Shared Function CheckOrderByClause(strOrderBy As String) As String
-        ' Nothing skips the check, and an empty string also passes because the pattern accepts
-        ' zero characters. Either way the caller must supply at least one column, or the statement
-        ' ends in a bare ORDER BY. ASC and DESC pass as word characters, while quotes,
-        ' parentheses, semicolons and dashes do not. For example, "[Name] DESC, [SupplierID]" is
-        ' accepted and "Name;" is refused.
-        If strOrderBy IsNot Nothing AndAlso Not Regex.IsMatch(strOrderBy, "^[\w\s\[\]\.,]*$") Then
-            Throw New ArgumentException("Invalid ORDER BY clause.")
-        End If
-        Return strOrderBy
-    End Function
-
 #End Region
 
 

@@ -88,7 +88,7 @@ Partial Friend NotInheritable Class clsDbSMSupplier
 	''' Inserts a row without SupplierID, letting the database generate it, then reads the new key
 	''' back into drRow("SupplierID").
 	''' </summary>
-	Friend Overloads Shared Sub InsertAutoKeys(ByVal scConnection As SqlConnection, ByVal drRow As clsDbSMSupplier.clsDrSMSupplier)
+	Friend Shared Sub InsertAutoKeys(ByVal scConnection As SqlConnection, ByVal drRow As clsDbSMSupplier.clsDrSMSupplier)
 
 		Try
 
@@ -163,7 +163,7 @@ Partial Friend NotInheritable Class clsDbSMSupplier
 	''' Inserts a row using the SupplierID already in drRow; no key is read back, so the row is left
 	''' unchanged.
 	''' </summary>
-	Friend Overloads Shared Sub InsertManualKeys(ByVal scConnection As SqlConnection, ByVal drRow As clsDbSMSupplier.clsDrSMSupplier)
+	Friend Shared Sub InsertManualKeys(ByVal scConnection As SqlConnection, ByVal drRow As clsDbSMSupplier.clsDrSMSupplier)
 
 		Try
 

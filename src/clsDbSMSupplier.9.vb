@@ -1,6 +1,7 @@
 Imports System.Data.SqlClient
 
 Partial Friend NotInheritable Class clsDbSMSupplier
+    Private Const mc_strTableName As String = "Supplier"
 
 
 #Region "Methods - Public - GetDataSet - Automatic"

@@ -530,4 +530,51 @@ TryAgain:
         End Try
     End Function
 
+    ''' <summary>
+    ''' The first item whose code matches, ignoring case, or Nothing.
+    ''' </summary>
+    Function GetItemsByCode(ByVal strCode As String) As Item
+        Try
+            Return m_xeroAPI.Items.Find().FirstOrDefault(Function(i) String.Equals(i.Code, strCode, StringComparison.OrdinalIgnoreCase))
+        Catch ex1 As ValidationException
+            Throw ex1
+        Catch ex2 As XeroApiException
+            Throw ex2
+        Catch ex As Exception
+            Throw ex
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' The first tax rate whose name matches, ignoring case, or Nothing.
+    ''' </summary>
+    Function GetTaxRateByName(ByVal strName As String) As TaxRate
+        Try
+            Return m_xeroAPI.TaxRates.Find().FirstOrDefault(Function(t) String.Equals(t.Name, strName, StringComparison.OrdinalIgnoreCase))
+        Catch ex1 As ValidationException
+            Throw ex1
+        Catch ex2 As XeroApiException
+            Throw ex2
+        Catch ex As Exception
+            Throw ex
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' This always returns an empty string. A failed create shows up only as an exception.
+    ''' </summary>
+    Function ImportCreditNote(ByVal objCreditNote As CreditNote) As String
+        Try
+            m_xeroAPI.CreditNotes.Create(objCreditNote)
+        Catch ex1 As ValidationException
+            Throw ex1
+        Catch ex2 As XeroApiException
+            Throw ex2
+        Catch ex As Exception
+            Throw ex
+        End Try
+
+        Return ""
+    End Function
+
 End Class

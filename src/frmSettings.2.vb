@@ -474,10 +474,10 @@ Partial Public Class frmSettings
                                            g_AppSettings.ReckonAccHostedRedirectURL, _
                                            g_AppSettings.ReckonAccHostedClientID, _
                                            g_AppSettings.ReckonAccHostedClientSecret, _
+                                           g_AppSettings.ReckonAccHostedSubscriptionKey, _
                                            g_AppSettings.ReckonAccHostedCompanyFile, _
                                            g_AppSettings.ReckonAccHostedUsername, _
-                                           g_AppSettings.ReckonAccHostedPassword, True, _
-                                           False)
+                                           g_AppSettings.ReckonAccHostedPassword, True)
             Try
                 ra.OpenConnection(QBXMLRPConnectionType.localQBD)
 

@@ -2,8 +2,6 @@
 Partial Public Class frmSettings
     Inherits System.Windows.Forms.Form
 
-    Private m_strDefaultJobUID As String
-
     ''' <summary>
     ''' Designer container for non-control components; it stays Nothing when the designer has added
     ''' none.

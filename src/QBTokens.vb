@@ -1,0 +1,15 @@
+Imports Newtonsoft.Json
+
+''' <summary>
+''' Tokens the identity server's token endpoint returns, read from its JSON reply.
+''' </summary>
+Public Class QBTokens
+    <JsonProperty("access_token")>
+    Public Property AccessToken As String
+    <JsonProperty("refresh_token")>
+    Public Property RefreshToken As String
+    <JsonProperty("expires_in")>
+    Public Property ExpiresIn As Integer
+    <JsonProperty("token_type")>
+    Public Property TokenType As String
+End Class
