@@ -7,9 +7,10 @@ export LANG=en_AU.UTF-8 MONO_IOMAP=all
 for proj in tests/BrivoRixMYOBLiveInterface.Tests.vbproj stubs/SqlServer/SqlServer.vbproj stubs/ReckonHosted/ReckonHosted.vbproj; do
   dotnet build "$proj" -nologo -v q -clp:ErrorsOnly || exit 1
 done
-# The BrivoRix database stand-in the data-layer and service tests use (settings: 127.0.0.1,14330, sa/x).
+# The BrivoRix database stand-in the data-layer and service tests use (settings: 127.0.0.1,$BRIVORIX_SQL_PORT, sa/x).
 dbdir=$(mktemp -d)
-mono stubs/SqlServer/bin/Debug/net48/SqlServerStandIn.exe 14330 "$dbdir/brivorix.db" db/BrivoRix.sql --user sa --password x < /dev/null > "$dbdir/sql.log" 2>&1 &
+export BRIVORIX_SQL_PORT=${BRIVORIX_SQL_PORT:-14330}
+mono stubs/SqlServer/bin/Debug/net48/SqlServerStandIn.exe $BRIVORIX_SQL_PORT "$dbdir/brivorix.db" db/BrivoRix.sql --user sa --password x < /dev/null > "$dbdir/sql.log" 2>&1 &
 sqlpid=$!
 trap 'kill -TERM $sqlpid 2>/dev/null; wait $sqlpid 2>/dev/null; rm -rf "$dbdir"' EXIT
 for i in $(seq 1 100); do grep -q "^listening" "$dbdir/sql.log" && break; sleep 0.1; done
