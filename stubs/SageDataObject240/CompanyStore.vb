@@ -105,15 +105,16 @@ Namespace StandIn.SageDataObject240
 
 
         ''' <summary>
-        ''' Validates and stores one posted document: ACCOUNT_REF must be in strAccountList, every
-        ''' item's STOCK_CODE in "Stock", and the number (strNumberField) not used before by this kind.
+        ''' Validates and stores one posted document: ACCOUNT_REF must be in strAccountList (one list,
+        ''' or several joined by commas), every item's STOCK_CODE in "Stock", and the number
+        ''' (strNumberField) not used before by this kind.
         ''' False with the workspace's last error set when a check fails.
         ''' </summary>
         Friend Shared Function Post(oWS As Global.SageDataObject240.WorkSpace, strKind As String, strAccountList As String, strNumberField As String,
                                     oHeader As Global.SageDataObject240.Fields, lstItems As List(Of Global.SageDataObject240.Fields)) As Boolean
             Dim objCompany As JObject = oWS.LoadCompany()
             Dim strAccount As String = oHeader.Text("ACCOUNT_REF")
-            If strAccount = "" OrElse FindRecord(objCompany, strAccountList, "Reference", strAccount) Is Nothing Then
+            If strAccount = "" OrElse Array.TrueForAll(strAccountList.Split(","c), Function(strList) FindRecord(objCompany, strList, "Reference", strAccount) Is Nothing) Then
                 oWS.LastErrorText = strKind & ": account '" & strAccount & "' is not in " & strAccountList & "."
                 Return False
             End If

@@ -11,7 +11,8 @@ Namespace SageDataObject240
 
     ''' <summary>
     ''' A sales invoice (account from "Customers", stored as posted\SalesInvoice-n.json) or, with
-    ''' Type i_PURCHASE, a purchase invoice (account from "Suppliers", posted\PurchaseInvoice-n.json).
+    ''' Type i_PURCHASE, a purchase invoice (account from "Suppliers" or "Customers",
+    ''' posted\PurchaseInvoice-n.json).
     ''' </summary>
     Public Class InvoicePost
 
@@ -40,7 +41,7 @@ Namespace SageDataObject240
         ''' <summary>True when posted; False when a check fails (nothing is stored).</summary>
         Public Function Update() As Boolean
             If Type = InvoiceType.i_PURCHASE Then
-                Return CompanyStore.Post(m_oWS, "PurchaseInvoice", "Suppliers", "INVOICE_NUMBER", m_oHeader, m_oItems.AllFields())
+                Return CompanyStore.Post(m_oWS, "PurchaseInvoice", "Suppliers,Customers", "INVOICE_NUMBER", m_oHeader, m_oItems.AllFields())
             End If
             Return CompanyStore.Post(m_oWS, "SalesInvoice", "Customers", "INVOICE_NUMBER", m_oHeader, m_oItems.AllFields())
         End Function
