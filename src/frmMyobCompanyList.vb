@@ -22,7 +22,7 @@ Public Class frmMyobCompanyList
         End Try
     End Sub
 
-    Private Sub dgvCompanyFile_CellContentDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgvCompanyFile.CellContentDoubleClick
+    Private Sub dgvCompanyFile_CellDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgvCompanyFile.CellDoubleClick
         If e.RowIndex < 0 Then
             Exit Sub
         End If
