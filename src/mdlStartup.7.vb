@@ -470,9 +470,9 @@ Partial Module mdlStartup
                     Dim strStatusMsg As String = ""
 
                     objRA.GetResponseStatus(strXML, strResponseCode, strStatusMsg)
-                    ' Only the response code "0" counts as success. Any other code throws with the
-                    ' status message.
-                    If strResponseCode = "0" Then
+                    ' One code per line is concatenated (two lines give "00"): all zeros count as
+                    ' success. Any other code throws with the status message.
+                    If strResponseCode <> "" AndAlso strResponseCode.Replace("0", "") = "" Then
                         'success
                     Else
                         Throw New Exception(CStr(strStatusMsg))
