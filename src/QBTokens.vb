@@ -8,8 +8,4 @@ Public Class QBTokens
     Public Property AccessToken As String
     <JsonProperty("refresh_token")>
     Public Property RefreshToken As String
-    <JsonProperty("expires_in")>
-    Public Property ExpiresIn As Integer
-    <JsonProperty("token_type")>
-    Public Property TokenType As String
 End Class
