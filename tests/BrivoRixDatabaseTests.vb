@@ -189,3 +189,166 @@ Public Class DatabaseTests
     End Sub
 
 End Class
+
+''' <summary>
+''' The sync service (-srv under mono-service) and the settings window's "Manually Sync Data":
+''' customers and suppliers from the database stand-in to the Xero OAuth 2.0 stand-in, payment
+''' status back.
+''' </summary>
+Public Class SyncServiceTests
+
+    Private Const TENANT As String = "5a1e0000-0000-4000-8000-00000000a001"
+    Private ReadOnly m_strXero As String = NewTempDir()
+    Private ReadOnly m_strLogs As String = NewTempDir()
+
+    ''' <summary>The database seed, an organisation whose invoices INV-1 (paid 5 Mar 2024), INV-2
+    ''' (authorised) and INV-5 (paid 1 Apr 2024) Xero knows, INV"4 that its filter cannot read, and a held token in both stores.</summary>
+    Public Sub New()
+        SeedParties()
+        For Each strInvoice In {"INV-1", "INV-2", "INV-3", "INV""4", "INV-5"}
+            AddInvoice(strInvoice, 1, False)
+        Next
+        Dim strOrg As String = Path.Combine(m_strXero, "Demo")
+        Directory.CreateDirectory(strOrg)
+        File.WriteAllText(Path.Combine(strOrg, "Organisation.json"), "{""OrganisationID"":""" & TENANT & """,""Name"":""Demo Co""}")
+        File.WriteAllText(Path.Combine(strOrg, "Invoices.json"), "[{""InvoiceNumber"":""INV-1"",""Status"":""PAID"",""FullyPaidOnDate"":""2024-03-05T00:00:00""}," &
+                          "{""InvoiceNumber"":""INV-2"",""Status"":""AUTHORISED""},{""InvoiceNumber"":""INV-5"",""Status"":""PAID"",""FullyPaidOnDate"":""2024-04-01T00:00:00""}]")
+        File.WriteAllText(Path.Combine(strOrg, "Contacts.json"), "[{""ContactID"":""c0000000-0000-4000-8000-000000000001"",""Name"":""ACME PTY LTD"",""IsCustomer"":false}]")
+        Dim strExpiry As String = Date.UtcNow.AddDays(1).ToString("yyyy-MM-ddTHH:mm:ssZ")
+        File.WriteAllText(Path.Combine(m_strXero, ".tokens.json"), "{""held-token"":""" & strExpiry & """}")
+        File.WriteAllText(Path.Combine(ProgramDir, "XeroOAuth20Tokens.json"), "{""AccessToken"":""held-token"",""RefreshToken"":""r"",""ExpiresAtUtc"":""" & strExpiry & """}")
+    End Sub
+
+    Private Sub WriteSyncSettings(strScheduleTime As String, ParamArray aPairs() As String)
+        Dim dic = DbSettings("LoggingFolder", m_strLogs, "ScheduleIntervalInSecond", "1", "BrivoRixSyncScheduleTime", strScheduleTime,
+                             "XeroUseOAuth10", "false", "XeroOAuth20ClientID", "id", "XeroOAuth20ClientSecret", "secret",
+                             "XeroOAuth20RedirectURL", "http://localhost:5000/callback", "XeroOAuth20TenantID", TENANT)
+        For Each kv In Row(aPairs)
+            dic(kv.Key) = kv.Value
+        Next
+        WriteSettings(dic)
+    End Sub
+
+    ''' <summary>The current minute as the schedule, once at least 20 seconds of it are left.</summary>
+    Private Shared Function CurrentMinute() As String
+        If Date.Now.Second > 40 Then Threading.Thread.Sleep((61 - Date.Now.Second) * 1000)
+        Return Date.Now.ToString("hh:mm tt")
+    End Function
+
+    ''' <summary>Runs the service until its log passes bDone (then intAfterMs more), stops it with
+    ''' SIGTERM and returns the log.</summary>
+    Private Function RunService(bDone As Func(Of String, Boolean), intAfterMs As Integer, intTimeoutSeconds As Integer) As String
+        Dim strLock As String = Path.Combine(m_strLogs, "svc.lock")
+        Dim psi As New Diagnostics.ProcessStartInfo("mono-service", String.Format("--no-daemon -l:""{0}"" -d:""{1}"" ""{2}"" -srv", strLock, ProgramDir, ProgramExe))
+        psi.UseShellExecute = False
+        psi.EnvironmentVariables("LANG") = "en_AU.UTF-8"
+        psi.EnvironmentVariables("MONO_IOMAP") = "all"
+        psi.EnvironmentVariables("XERO_STANDIN_DIR") = m_strXero
+        Using p = Diagnostics.Process.Start(psi)
+            Dim dtEnd = Date.Now.AddSeconds(intTimeoutSeconds)
+            While Not bDone(ReadLog()) AndAlso Date.Now < dtEnd
+                Threading.Thread.Sleep(200)
+            End While
+            Threading.Thread.Sleep(intAfterMs)
+            RunProcess("kill", "-TERM " & p.Id)
+            Assert.True(p.WaitForExit(30000))
+        End Using
+        Return ReadLog()
+    End Function
+
+    Private Function ReadLog() As String
+        Dim astrFiles = Directory.GetFiles(m_strLogs, "BrivoRixSyncServiceLog*")
+        Return If(astrFiles.Length = 0, "", File.ReadAllText(astrFiles.Single()))
+    End Function
+
+    ''' <summary>Each log line without its time stamp.</summary>
+    Private Shared Function LogLines(strLog As String) As String()
+        Return strLog.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(l) String.Join(" ", l.Trim().Split(" "c).Skip(3))).ToArray()
+    End Function
+
+    Private Function XeroContacts() As Newtonsoft.Json.Linq.JArray
+        Return Newtonsoft.Json.Linq.JArray.Parse(File.ReadAllText(Path.Combine(m_strXero, "Demo", "Contacts.json")))
+    End Function
+
+    ''' <summary>Invoice name → "paid|paid-on date" ("-" for NULL).</summary>
+    Private Shared Function InvoiceStates() As String()
+        Return Query("SELECT [Name], [PaymentReceived], [PaymentReceivedOn] FROM [SalesInvoice] ORDER BY [Name]").Rows.Cast(Of DataRow).
+            Select(Function(r) CStr(r("Name")) & "|" & CStr(r("PaymentReceived")) & "|" & If(r("PaymentReceivedOn") Is DBNull.Value, "-", CDate(r("PaymentReceivedOn")).ToString("yyyy-MM-dd"))).ToArray()
+    End Function
+
+    Private Shared ReadOnly m_astrSynced As String() = {"INV""4|False|-", "INV-1|True|2024-03-05", "INV-2|False|-", "INV-3|False|-", "INV-5|True|2024-04-01"}
+
+    <Fact>
+    Public Sub Service_AtTheScheduledMinute_SyncsContactsAndPaymentStatus()
+        WriteSyncSettings(Date.Now.AddMinutes(1).ToString("hh:mm tt"))
+        Dim strLog = RunService(Function(s) s.Contains("Sync Data Finished"), 0, 100)
+
+        Assert.Equal({"INFO BrivoRix Sync Service has been started.",
+                      "INFO Sync Customer to Xero - Start", "INFO Sync Customer to Xero - Finished",
+                      "INFO Sync Suppier to Xero - Start", "INFO Sync Suppier to Xero - Finished",
+                      "INFO Sync Payment Status from Xero To BrivoRix - Start",
+                      "ERROR Error in update payment status for invoice#: INV""4. Error:The where filter 'InvoiceNumber.ToUpper()==""INV""4""' could not be read: a string is not closed.",
+                      "INFO Sync Payment Status from Xero To BrivoRix - Finished", "INFO Sync Data Finished",
+                      "INFO BrivoRix Sync Service has been stopped."}, LogLines(strLog))
+        ' The Xero contact of the same name (other case) is updated, the others are created.
+        Dim arrContacts = XeroContacts()
+        Assert.Equal({"Acme Pty Ltd|c0000000-0000-4000-8000-000000000001|True|False", "Bare Customer||True|False",
+                      "Plain Supplier||False|True", "Steel Supplies||False|True"},
+                     arrContacts.Select(Function(c) c("Name").ToString() & "|" & If(c("Name").ToString() = "Acme Pty Ltd", c("ContactID").ToString(), "") & "|" & c("IsCustomer").ToString() & "|" & c("IsSupplier").ToString()).OrderBy(Function(s) s).ToArray())
+        Dim objAcme = arrContacts.Single(Function(c) c("Name").ToString() = "Acme Pty Ltd")
+        Assert.Equal("Ann|Lee|ann@example.com|DEFAULT=03 9000 0001,MOBILE=0400 000 003,DDI=03 9000 0002,FAX=03 9000 0004|POBOX=1 Main St 3000,STREET=1 Main St 3000",
+                     String.Join("|", objAcme("FirstName"), objAcme("LastName"), objAcme("EmailAddress"),
+                                 String.Join(",", objAcme("Phones").Select(Function(p) p("PhoneType").ToString() & "=" & p("PhoneNumber").ToString())),
+                                 String.Join(",", objAcme("Addresses").Select(Function(a) a("AddressType").ToString() & "=" & a("AddressLine1").ToString() & " " & a("PostalCode").ToString()))))
+        Assert.Equal(m_astrSynced, InvoiceStates())
+        Dim strSynced As String = clsSettings.LoadSettings().BrivoRixLastSyncedData
+        Assert.True((Date.Now - Date.Parse(strSynced)).TotalMinutes < 3, strSynced)
+    End Sub
+
+    ''' <summary>Only a tick in the scheduled minute runs, and only once a minute has passed since
+    ''' the last sync (so later ticks of the same minute do not run again).</summary>
+    <Theory>
+    <InlineData(0, False, 1)>
+    <InlineData(2, False, 0)>
+    <InlineData(0, True, 0)>
+    Public Sub Service_RunsOnlyInTheScheduledMinuteAndOnce(intMinutesAhead As Integer, blnJustSynced As Boolean, intRuns As Integer)
+        Dim strSchedule As String = CurrentMinute()
+        strSchedule = Date.Parse(strSchedule).AddMinutes(intMinutesAhead).ToString("hh:mm tt")
+        WriteSyncSettings(strSchedule, "BrivoRixLastSyncedData", If(blnJustSynced, Date.Now.AddSeconds(-5), New Date(2013, 10, 4)).ToString("dd/MM/yyyy hh:mm:ss tt"))
+        Dim strLog = RunService(Function(s) s.Contains(If(intRuns = 0, "started.", "Sync Data Finished")), 4000, 30)
+        Assert.Contains("BrivoRix Sync Service has been started.", strLog)
+        Assert.Equal(intRuns, LogLines(strLog).Count(Function(l) l = "INFO Sync Customer to Xero - Start"))
+        Assert.Equal(intRuns, LogLines(strLog).Count(Function(l) l = "INFO Sync Data Finished"))
+        Assert.Equal(intRuns = 1, File.Exists(Path.Combine(m_strXero, "Demo", "Contacts.json")) AndAlso XeroContacts().Count = 4)
+    End Sub
+
+    <Fact>
+    Public Sub Service_FailingStep_LogsItsErrorAndTheLaterStepsRun()
+        AddParty(2, "")
+        WriteSyncSettings(CurrentMinute())
+        Dim strLog = RunService(Function(s) s.Contains("Sync Data Finished"), 0, 30)
+        Dim astrLines = LogLines(strLog)
+        Assert.Contains("ERROR Sync Customer to Xero Error: A validation exception occurred: a new contact must have a Name.", astrLines)
+        Assert.DoesNotContain("INFO Sync Customer to Xero - Finished", astrLines)
+        Assert.Contains("INFO Sync Suppier to Xero - Finished", astrLines)
+        Assert.Equal({"ACME PTY LTD", "Plain Supplier", "Steel Supplies"}, XeroContacts().Select(Function(c) c("Name").ToString()).OrderBy(Function(s) s).ToArray())
+        Assert.Equal(m_astrSynced, InvoiceStates())
+    End Sub
+
+    <Fact>
+    Public Sub ManuallySyncData_RunsTheSameStepsAndShowsEachError()
+        AddParty(2, "")
+        WriteSyncSettings("11:00 PM")
+        Environment.SetEnvironmentVariable("XERO_STANDIN_DIR", m_strXero)
+        Using frm As New frmSettings()
+            frm.Show()
+            frm.tabControlMain.SelectedTab = frm.tabBrivoRix
+            Dim lstMessages = CollectMessageBoxes(Sub() frm.btnBrivoRixManuallySycData.PerformClick())
+            Assert.Equal({"Sync Customer Error: A validation exception occurred: a new contact must have a Name.", "Synced Finished"}, lstMessages.ToArray())
+            Assert.Equal("", frm.lblBrivoRixSyncDataStatus.Text)
+        End Using
+        Assert.Equal({"ACME PTY LTD", "Plain Supplier", "Steel Supplies"}, XeroContacts().Select(Function(c) c("Name").ToString()).OrderBy(Function(s) s).ToArray())
+        Assert.Equal(m_astrSynced, InvoiceStates())
+    End Sub
+
+End Class
