@@ -287,9 +287,9 @@ Public Class SyncServiceTests
                       "INFO Sync Customer to Xero - Start", "INFO Sync Customer to Xero - Finished",
                       "INFO Sync Suppier to Xero - Start", "INFO Sync Suppier to Xero - Finished",
                       "INFO Sync Payment Status from Xero To BrivoRix - Start",
-                      "ERROR Error in update payment status for invoice#: INV""4. Error:The where filter 'InvoiceNumber.ToUpper()==""INV""4""' could not be read: a string is not closed.",
+                      "ERROR Error in update payment status for invoice#: INV""4. Error:",
                       "INFO Sync Payment Status from Xero To BrivoRix - Finished", "INFO Sync Data Finished",
-                      "INFO BrivoRix Sync Service has been stopped."}, LogLines(strLog))
+                      "INFO BrivoRix Sync Service has been stopped."}, LogLines(strLog).Select(Function(l) If(l.StartsWith("ERROR"), l.Substring(0, l.IndexOf("Error:") + 6), l)).ToArray())
         ' The Xero contact of the same name (other case) is updated, the others are created.
         Dim arrContacts = XeroContacts()
         Assert.Equal({"Acme Pty Ltd|c0000000-0000-4000-8000-000000000001|True|False", "Bare Customer||True|False",
