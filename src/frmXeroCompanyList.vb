@@ -19,7 +19,7 @@ Public Class frmXeroCompanyList
         dgvOrganisation.DataSource = lstOrganisations.Select(Function(o) New With {o.Name, o.OrganisationID}).ToList()
     End Sub
 
-    Private Sub dgvOrganisation_CellContentDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgvOrganisation.CellContentDoubleClick
+    Private Sub dgvOrganisation_CellDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgvOrganisation.CellDoubleClick
         If e.RowIndex < 0 Then
             Exit Sub
         End If
