@@ -5,6 +5,7 @@ Imports Newtonsoft.Json.Linq
 Imports Xero.NetStandard.OAuth2.Client
 Imports Xero.NetStandard.OAuth2.Model.Accounting
 Imports StandIn.XeroOAuth2
+Imports StandIn.XeroStore
 
 Namespace Xero.NetStandard.OAuth2.Api
 
@@ -75,7 +76,7 @@ Namespace Xero.NetStandard.OAuth2.Api
                                 arrOptions = New JArray()
                                 objCat("Options") = arrOptions
                             End If
-                            If arrOptions.OfType(Of JObject)().Any(Function(o) String.Equals(StringOf(o, "Name"), objNew.Name, StringComparison.OrdinalIgnoreCase)) Then
+                            If arrOptions.OfType(Of JObject)().Any(Function(o) String.Equals(Str(o, "Name"), objNew.Name, StringComparison.OrdinalIgnoreCase)) Then
                                 Throw New ApiException(400, "A validation exception occurred: the tracking option name '" & objNew.Name & "' must be unique in the category.")
                             End If
                             arrOptions.Add(ToJObject(objNew))
@@ -98,7 +99,7 @@ Namespace Xero.NetStandard.OAuth2.Api
 
         Private Function Query(Of T)(strAccessToken As String, strTenantId As String, strEntity As String, strWhere As String) As List(Of T)
             Dim strOrgDir = clsTokenStore.Open(strAccessToken, strTenantId)
-            Return clsStore.Query(Of T)(strOrgDir, strEntity, strWhere)
+            Return clsTenants.Query(Of T)(strOrgDir, strEntity, strWhere)
         End Function
 
         ''' <summary>Stores new documents with fresh ids; each names an existing contact (400 otherwise).</summary>
@@ -138,18 +139,18 @@ Namespace Xero.NetStandard.OAuth2.Api
                 Throw New ApiException(400, "A validation exception occurred: each of the " & strEntity & " must have a Contact.")
             End If
             Dim guidId = GuidOf(objContact, "ContactID")
-            Dim strName = StringOf(objContact, "Name")
+            Dim strName = Str(objContact, "Name")
             Dim objFound As JObject
             If guidId.HasValue Then
                 objFound = arrContacts.OfType(Of JObject)().FirstOrDefault(Function(c) HasGuid(c, "ContactID", guidId.Value))
             Else
-                objFound = arrContacts.OfType(Of JObject)().FirstOrDefault(Function(c) String.Equals(StringOf(c, "Name"), strName, StringComparison.OrdinalIgnoreCase))
+                objFound = arrContacts.OfType(Of JObject)().FirstOrDefault(Function(c) String.Equals(Str(c, "Name"), strName, StringComparison.OrdinalIgnoreCase))
             End If
             If objFound Is Nothing Then
                 Throw New ApiException(400, "A validation exception occurred: the contact '" & If(guidId.HasValue, guidId.Value.ToString(), strName) & "' does not exist in this organisation.")
             End If
             Return New JObject(New JProperty("ContactID", GuidOf(objFound, "ContactID").Value.ToString()),
-                               New JProperty("Name", StringOf(objFound, "Name")))
+                               New JProperty("Name", Str(objFound, "Name")))
         End Function
 
         ''' <summary>LineAmount = Quantity × UnitAmount less the discount, where not given (as Xero works it out).</summary>
@@ -175,13 +176,13 @@ Namespace Xero.NetStandard.OAuth2.Api
                     For Each objContact In objContacts._Contacts
                         Dim objRec = ToJObject(objContact)
                         Dim guidId = GuidOf(objRec, "ContactID")
-                        Dim strName = StringOf(objRec, "Name")
+                        Dim strName = Str(objRec, "Name")
                         Dim objFound As JObject = Nothing
                         If blnUpdate AndAlso guidId.HasValue Then
                             objFound = arr.OfType(Of JObject)().FirstOrDefault(Function(c) HasGuid(c, "ContactID", guidId.Value))
                         End If
                         If objFound Is Nothing AndAlso Not String.IsNullOrEmpty(strName) Then
-                            Dim objSameName = arr.OfType(Of JObject)().FirstOrDefault(Function(c) String.Equals(StringOf(c, "Name"), strName, StringComparison.OrdinalIgnoreCase))
+                            Dim objSameName = arr.OfType(Of JObject)().FirstOrDefault(Function(c) String.Equals(Str(c, "Name"), strName, StringComparison.OrdinalIgnoreCase))
                             If objSameName IsNot Nothing AndAlso Not blnUpdate Then
                                 Throw New ApiException(400, "A validation exception occurred: the contact name '" & strName & "' is already assigned to another contact.")
                             End If

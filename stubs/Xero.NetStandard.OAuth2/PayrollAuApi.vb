@@ -5,6 +5,7 @@ Imports Newtonsoft.Json.Linq
 Imports Xero.NetStandard.OAuth2.Client
 Imports Xero.NetStandard.OAuth2.Model.PayrollAu
 Imports StandIn.XeroOAuth2
+Imports StandIn.XeroStore
 
 Namespace Xero.NetStandard.OAuth2.Api
 
@@ -101,7 +102,7 @@ Namespace Xero.NetStandard.OAuth2.Api
 
         Private Function Query(Of T)(strAccessToken As String, strTenantId As String, strEntity As String, strWhere As String) As List(Of T)
             Dim strOrgDir = clsTokenStore.Open(strAccessToken, strTenantId)
-            Return clsStore.Query(Of T)(strOrgDir, strEntity, strWhere)
+            Return clsTenants.Query(Of T)(strOrgDir, strEntity, strWhere)
         End Function
 
         Private Sub CheckTimesheet(strOrgDir As String, objTs As Timesheet)

@@ -1,93 +1,25 @@
-' Stand-in helpers for the Xero OAuth 2.0 library (store, tokens, tasks): organisation folders of JSON files under XERO_STANDIN_DIR, shared with the OAuth 1.0 stand-in.
+' Stand-in helper shared by both Xero stand-ins (Xero.NetStandard.OAuth2 and, linked in, Xero.Api): an organisation folder's JSON record files (read, locked whole rewrite, where filter) and JSON value helpers.
 
+Imports System.Globalization
 Imports System.IO
 Imports System.Text
 Imports System.Threading
-Imports System.Threading.Tasks
 Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Linq
-Imports Xero.NetStandard.OAuth2.Client
-Imports Xero.NetStandard.OAuth2.Model.Accounting
-Imports Xero.NetStandard.OAuth2.Token
 
-Namespace StandIn.XeroOAuth2
+Namespace StandIn.XeroStore
 
-    ''' <summary>Runs the work at once and hands back a finished task (errors inside the task).</summary>
-    Friend Module clsTasks
-        Friend Function Run(Of T)(fnWork As Func(Of T)) As Task(Of T)
-            Try
-                Return Task.FromResult(fnWork())
-            Catch ex As Exception
-                Return Task.FromException(Of T)(ex)
-            End Try
-        End Function
-    End Module
-
-    ''' <summary>The organisation folders and their record files.</summary>
+    ''' <summary>The record files &lt;org folder&gt;/&lt;Entity&gt;.json (each library finds the folder its own way).</summary>
     Friend Module clsStore
 
         Friend Const DATE_FORMAT As String = "yyyy-MM-ddTHH:mm:ss"
         Private ReadOnly m_eUtf8 As New UTF8Encoding(False)
 
-        Friend ReadOnly Property Serializer As JsonSerializer
-            Get
-                Return JsonSerializer.Create(New JsonSerializerSettings With {
-                    .NullValueHandling = NullValueHandling.Ignore,
-                    .DateFormatString = DATE_FORMAT,
-                    .DateTimeZoneHandling = DateTimeZoneHandling.Unspecified})
-            End Get
-        End Property
-
-        ''' <summary>The store root, from the environment variable XERO_STANDIN_DIR.</summary>
-        Friend Function RootDir() As String
-            Dim strDir As String = Environment.GetEnvironmentVariable("XERO_STANDIN_DIR")
-            If String.IsNullOrEmpty(strDir) Then
-                Throw New InvalidOperationException("XERO_STANDIN_DIR is not set: it must name the folder of Xero organisation folders.")
-            End If
-            Directory.CreateDirectory(strDir)
-            Return strDir
-        End Function
-
-        ''' <summary>Each sub-folder with an Organisation.json, with its folder path.</summary>
-        Friend Function ListOrganisationFolders() As List(Of KeyValuePair(Of String, Organisation))
-            Dim lstResult As New List(Of KeyValuePair(Of String, Organisation))
-            Dim astrDirs = Directory.GetDirectories(RootDir())
-            Array.Sort(astrDirs, StringComparer.Ordinal)
-            For Each strDir In astrDirs
-                Dim strFile As String = Path.Combine(strDir, "Organisation.json")
-                If File.Exists(strFile) Then
-                    Dim objOrg = ReadToken(strFile).ToObject(Of Organisation)(Serializer)
-                    If objOrg IsNot Nothing AndAlso objOrg.OrganisationID.HasValue Then
-                        lstResult.Add(New KeyValuePair(Of String, Organisation)(strDir, objOrg))
-                    End If
-                End If
-            Next
-            Return lstResult
-        End Function
-
-        Friend Function ListOrganisations() As List(Of Organisation)
-            Return ListOrganisationFolders().Select(Function(p) p.Value).ToList()
-        End Function
-
-        ''' <summary>The folder whose Organisation.json has this OrganisationID; 404 when none.</summary>
-        Friend Function FindOrgDir(strTenantId As String) As String
-            Dim guidTenant As Guid
-            If String.IsNullOrWhiteSpace(strTenantId) OrElse Not Guid.TryParse(strTenantId.Trim, guidTenant) Then
-                Throw New ApiException(404, "The tenant id '" & strTenantId & "' is not a valid organisation id (xero-tenant-id).")
-            End If
-            For Each objPair In ListOrganisationFolders()
-                If objPair.Value.OrganisationID.Value = guidTenant Then Return objPair.Key
-            Next
-            Throw New ApiException(404, "The organisation (tenant) '" & strTenantId & "' was not found or is not connected.")
-        End Function
-
         Private Function ReadToken(strFile As String) As JToken
+            Dim strJson As String
             Using objReader As New StreamReader(strFile, Encoding.UTF8, True)
-                Return ParseToken(objReader.ReadToEnd())
+                strJson = objReader.ReadToEnd()
             End Using
-        End Function
-
-        Private Function ParseToken(strJson As String) As JToken
             If String.IsNullOrWhiteSpace(strJson) Then Return Nothing
             Using objJr As New JsonTextReader(New StringReader(strJson))
                 objJr.DateParseHandling = DateParseHandling.None
@@ -98,7 +30,7 @@ Namespace StandIn.XeroOAuth2
 
         Private Function WriteToken(objToken As JToken) As String
             Dim objSb As New StringBuilder
-            Using objSw As New StringWriter(objSb, Globalization.CultureInfo.InvariantCulture)
+            Using objSw As New StringWriter(objSb, CultureInfo.InvariantCulture)
                 Using objJw As New JsonTextWriter(objSw)
                     objJw.Formatting = Formatting.Indented
                     objJw.DateFormatString = DATE_FORMAT
@@ -117,7 +49,7 @@ Namespace StandIn.XeroOAuth2
             Return CType(objToken, JArray)
         End Function
 
-        ''' <summary>A file holding one object (PayItems.json); Nothing when missing.</summary>
+        ''' <summary>A file holding one object (Organisation.json, PayItems.json); Nothing when missing.</summary>
         Friend Function ReadObject(strOrgDir As String, strEntity As String) As JObject
             Dim strFile As String = Path.Combine(strOrgDir, strEntity & ".json")
             If Not File.Exists(strFile) Then Return Nothing
@@ -147,117 +79,91 @@ Namespace StandIn.XeroOAuth2
             End If
         End Sub
 
-        ''' <summary>A record (or model) as a JSON object, null properties left out.</summary>
-        Friend Function ToJObject(objModel As Object) As JObject
-            Return JObject.FromObject(objModel, Serializer)
-        End Function
-
-        Friend Function ToModel(Of T)(objToken As JToken) As T
-            Return objToken.ToObject(Of T)(Serializer)
-        End Function
-
-        ''' <summary>The records of an entity file that pass the where filter (all when blank).</summary>
-        Friend Function Query(Of T)(strOrgDir As String, strEntity As String, strWhere As String) As List(Of T)
-            Dim objFilter As clsWhere = If(String.IsNullOrWhiteSpace(strWhere), Nothing, New clsWhere(strWhere))
-            Dim lstResult As New List(Of T)
-            For Each objRec As JObject In ReadArray(strOrgDir, strEntity).OfType(Of JObject)()
-                If objFilter Is Nothing OrElse objFilter.Matches(objRec) Then lstResult.Add(ToModel(Of T)(objRec))
-            Next
-            Return lstResult
-        End Function
-
-        ''' <summary>The property of a record as a Guid, Nothing when absent or not a Guid.</summary>
-        Friend Function GuidOf(objRec As JObject, strName As String) As Guid?
-            Dim objVal = objRec.GetValue(strName, StringComparison.OrdinalIgnoreCase)
-            Dim guidVal As Guid
-            If objVal IsNot Nothing AndAlso objVal.Type <> JTokenType.Null AndAlso Guid.TryParse(objVal.ToString(), guidVal) Then Return guidVal
-            Return Nothing
-        End Function
-
-        ''' <summary>True when the record's property is this Guid.</summary>
-        Friend Function HasGuid(objRec As JObject, strName As String, guidVal As Guid) As Boolean
-            Dim guidRec = GuidOf(objRec, strName)
-            Return guidRec.HasValue AndAlso guidRec.Value = guidVal
-        End Function
-
-        Friend Function StringOf(objRec As JObject, strName As String) As String
-            Dim objVal = objRec.GetValue(strName, StringComparison.OrdinalIgnoreCase)
-            If objVal Is Nothing OrElse objVal.Type = JTokenType.Null Then Return Nothing
-            Return objVal.ToString()
+        ''' <summary>The records that pass the where filter (all when blank).</summary>
+        Friend Function Filter(colRecords As IEnumerable(Of JObject), strWhere As String) As List(Of JObject)
+            If String.IsNullOrWhiteSpace(strWhere) Then Return colRecords.ToList()
+            Dim objWhere As New clsWhere(strWhere)
+            Return colRecords.Where(Function(r) objWhere.Matches(r)).ToList()
         End Function
 
     End Module
 
-    ''' <summary>Access tokens issued by XeroClient, kept in &lt;XERO_STANDIN_DIR&gt;/.tokens.json (token → expiry, UTC).</summary>
-    Friend Module clsTokenStore
+    ''' <summary>Reading JSON property values in the store's formats (names matched ignoring case).</summary>
+    Friend Module clsJson
 
-        Private Const TOKEN_MINUTES As Integer = 30
-        Private Const RANDOM_CHARS As String = "ABCDEFGHIJKLMNOPQRSTUVWXYZabcdefghijklmnopqrstuvwxyz0123456789-_"
-
-        Private Function TokensFile() As String
-            Return Path.Combine(RootDir(), ".tokens.json")
-        End Function
-
-        Friend Function NewRandom(intLength As Integer) As String
-            Dim abData(intLength - 1) As Byte
-            Using objRng As New Security.Cryptography.RNGCryptoServiceProvider()
-                objRng.GetBytes(abData)
-            End Using
-            Dim objSb As New StringBuilder
-            For Each bVal In abData
-                objSb.Append(RANDOM_CHARS(bVal And &H3F))
-            Next
-            Return objSb.ToString()
-        End Function
-
-        ''' <summary>Fresh tokens; the access token is recorded with its expiry.</summary>
-        Friend Function Issue() As XeroOAuth2Token
-            Dim objToken As New XeroOAuth2Token With {
-                .AccessToken = NewRandom(48),
-                .RefreshToken = NewRandom(48),
-                .ExpiresAtUtc = DateTime.UtcNow.AddMinutes(TOKEN_MINUTES)}
-            Using objLock = New clsFileLock(TokensFile())
-                Dim dicTokens = ReadTokens()
-                For Each strOld In dicTokens.Where(Function(p) p.Value < DateTime.UtcNow).Select(Function(p) p.Key).ToList()
-                    dicTokens.Remove(strOld)
-                Next
-                dicTokens(objToken.AccessToken) = objToken.ExpiresAtUtc
-                WriteWhole(TokensFile(), JsonConvert.SerializeObject(dicTokens, Formatting.Indented))
-            End Using
+        ''' <summary>The property, or Nothing when absent or null.</summary>
+        Friend Function Prop(objRecord As JObject, strName As String) As JToken
+            If objRecord Is Nothing Then Return Nothing
+            Dim objToken As JToken = objRecord.GetValue(strName, StringComparison.OrdinalIgnoreCase)
+            If objToken Is Nothing OrElse objToken.Type = JTokenType.Null Then Return Nothing
             Return objToken
         End Function
 
-        Private Function ReadTokens() As Dictionary(Of String, DateTime)
-            Dim strFile As String = TokensFile()
-            Dim strJson As String = If(File.Exists(strFile), File.ReadAllText(strFile, Encoding.UTF8), "")
-            Dim dicTokens As Dictionary(Of String, DateTime) = Nothing
-            If Not String.IsNullOrWhiteSpace(strJson) Then
-                dicTokens = JsonConvert.DeserializeObject(Of Dictionary(Of String, DateTime))(strJson,
-                    New JsonSerializerSettings With {.DateTimeZoneHandling = DateTimeZoneHandling.Utc})
-            End If
-            Return If(dicTokens, New Dictionary(Of String, DateTime))
+        ''' <summary>A plain value as read (String, Long, Decimal, Boolean); an object or array as its JSON text.</summary>
+        Friend Function Raw(objToken As JToken) As Object
+            If objToken Is Nothing Then Return Nothing
+            If TypeOf objToken Is JValue Then Return DirectCast(objToken, JValue).Value
+            Return objToken.ToString(Formatting.None)
         End Function
 
-        ''' <summary>401 unless the token was issued here and has not expired.</summary>
-        Friend Sub CheckAccessToken(strAccessToken As String)
-            If String.IsNullOrWhiteSpace(strAccessToken) Then
-                Throw New ApiException(401, "Unauthorized: no access token was given (AuthenticationUnsuccessful).")
-            End If
-            Dim dicTokens As Dictionary(Of String, DateTime)
-            dicTokens = ReadTokens()
-            Dim dtExpiry As DateTime
-            If Not dicTokens.TryGetValue(strAccessToken, dtExpiry) Then
-                Throw New ApiException(401, "Unauthorized: the access token is not valid (AuthenticationUnsuccessful).")
-            End If
-            If dtExpiry <= DateTime.UtcNow Then
-                Throw New ApiException(401, "Unauthorized: the access token expired at " & dtExpiry.ToString("yyyy-MM-dd HH:mm:ss") & " UTC (TokenExpired).")
-            End If
-        End Sub
+        Friend Function Str(objRecord As JObject, strName As String) As String
+            Dim objValue As Object = Raw(Prop(objRecord, strName))
+            If objValue Is Nothing Then Return Nothing
+            Return Convert.ToString(objValue, CultureInfo.InvariantCulture)
+        End Function
 
-        ''' <summary>Checks the token, then finds the tenant's organisation folder.</summary>
-        Friend Function Open(strAccessToken As String, strTenantId As String) As String
-            CheckAccessToken(strAccessToken)
-            Return FindOrgDir(strTenantId)
+        Friend Function ToGuid(objValue As Object) As Guid?
+            If objValue Is Nothing Then Return Nothing
+            If TypeOf objValue Is Guid Then Return DirectCast(objValue, Guid)
+            Dim guiValue As Guid
+            If Guid.TryParse(Convert.ToString(objValue, CultureInfo.InvariantCulture), guiValue) Then Return guiValue
+            Return Nothing
+        End Function
+
+        Friend Function GuidOf(objRecord As JObject, strName As String) As Guid?
+            Return ToGuid(Raw(Prop(objRecord, strName)))
+        End Function
+
+        ''' <summary>True when the record's property is this Guid.</summary>
+        Friend Function HasGuid(objRecord As JObject, strName As String, guidVal As Guid) As Boolean
+            Dim guidRec = GuidOf(objRecord, strName)
+            Return guidRec.HasValue AndAlso guidRec.Value = guidVal
+        End Function
+
+        Friend Function ToDate(objValue As Object) As Date?
+            If objValue Is Nothing Then Return Nothing
+            If TypeOf objValue Is Date Then Return DirectCast(objValue, Date)
+            If TypeOf objValue Is DateTimeOffset Then Return DirectCast(objValue, DateTimeOffset).DateTime
+            Dim strValue As String = Convert.ToString(objValue, CultureInfo.InvariantCulture)
+            Dim dtValue As Date
+            If Date.TryParseExact(strValue, DATE_FORMAT, CultureInfo.InvariantCulture, DateTimeStyles.None, dtValue) Then Return dtValue
+            If Date.TryParse(strValue, CultureInfo.InvariantCulture, DateTimeStyles.RoundtripKind, dtValue) Then Return dtValue
+            Return Nothing
+        End Function
+
+        Friend Function DateOf(objRecord As JObject, strName As String) As Date?
+            Return ToDate(Raw(Prop(objRecord, strName)))
+        End Function
+
+        Friend Function ToDec(objValue As Object) As Decimal?
+            If objValue Is Nothing Then Return Nothing
+            Dim decValue As Decimal
+            If Decimal.TryParse(Convert.ToString(objValue, CultureInfo.InvariantCulture), NumberStyles.Float, CultureInfo.InvariantCulture, decValue) Then Return decValue
+            Return Nothing
+        End Function
+
+        Friend Function DecOf(objRecord As JObject, strName As String) As Decimal?
+            Return ToDec(Raw(Prop(objRecord, strName)))
+        End Function
+
+        Friend Function ObjOf(objRecord As JObject, strName As String) As JObject
+            Return TryCast(Prop(objRecord, strName), JObject)
+        End Function
+
+        Friend Function ArrOf(objRecord As JObject, strName As String) As IEnumerable(Of JToken)
+            Dim objArray As JArray = TryCast(Prop(objRecord, strName), JArray)
+            If objArray Is Nothing Then Return New List(Of JToken)()
+            Return objArray
         End Function
 
     End Module

@@ -1,18 +1,18 @@
-' Stand-in helper for the Xero OAuth 2.0 library (the API's "where" filter): a tiny evaluator for the filter forms the program sends, run against each stored record.
+' Stand-in helper shared by both Xero stand-ins (Xero.NetStandard.OAuth2 and, linked in, Xero.Api): a tiny evaluator for the API's "where" filter forms the program sends, run against each stored record.
 
 Imports System.Globalization
 Imports Newtonsoft.Json.Linq
-Imports Xero.NetStandard.OAuth2.Client
 
-Namespace StandIn.XeroOAuth2
+Namespace StandIn.XeroStore
 
     ''' <summary>
     ''' Parses a where text such as Name.ToUpper()=="X" or
     ''' EmployeeID == Guid.Parse("...") &amp;&amp; (StartDate >= DateTime(2024,1,1) &amp;&amp; EndDate &lt;= DateTime(2024,1,7))
     ''' and tests records against it. Supports ==, !=, &lt;, &lt;=, >, >=, &amp;&amp;, ||, parentheses, field paths with
     ''' .ToUpper()/.ToLower()/.Trim(), string and number literals, Guid.Parse("..."), DateTime(y,m,d[,h,m,s]), true, false, null.
+    ''' A missing field matches only == null / !=. Each library gives its own error (WhereError, in its own part of this class).
     ''' </summary>
-    Friend Class clsWhere
+    Partial Friend Class clsWhere
 
         Private Class Token
             Public Kind As String      ' "id", "str", "num", "op", "(", ")", ",", ".", "end"
@@ -43,7 +43,7 @@ Namespace StandIn.XeroOAuth2
         End Sub
 
         Private Sub Fail(strWhy As String)
-            Throw New ApiException(400, "The where filter '" & m_strWhere & "' could not be read: " & strWhy & ".")
+            Throw WhereError(m_strWhere, strWhy)
         End Sub
 
         Private Sub Tokenise(strText As String)
@@ -240,30 +240,15 @@ Namespace StandIn.XeroOAuth2
             End Select
         End Function
 
+
         Private Function ValueOf(objNode As Node, objRecord As JObject) As Object
             If objNode.Kind = "lit" Then Return objNode.Value
-            Dim objTok As JToken = objRecord
-            For Each strName In objNode.Path
-                Dim objObj = TryCast(objTok, JObject)
-                If objObj Is Nothing Then Return Nothing
-                objTok = objObj.GetValue(strName, StringComparison.OrdinalIgnoreCase)
-                If objTok Is Nothing Then Return Nothing
+            Dim objObj As JObject = objRecord
+            For i = 0 To objNode.Path.Count - 2
+                objObj = ObjOf(objObj, objNode.Path(i))
             Next
-            Dim objVal As Object
-            Select Case objTok.Type
-                Case JTokenType.Null, JTokenType.Undefined
-                    Return Nothing
-                Case JTokenType.String
-                    objVal = CStr(CType(objTok, JValue).Value)
-                Case JTokenType.Integer, JTokenType.Float
-                    objVal = Convert.ToDecimal(CType(objTok, JValue).Value, CultureInfo.InvariantCulture)
-                Case JTokenType.Boolean
-                    objVal = CBool(CType(objTok, JValue).Value)
-                Case JTokenType.Date
-                    objVal = CDate(CType(objTok, JValue).Value)
-                Case Else
-                    objVal = objTok.ToString()
-            End Select
+            Dim objVal As Object = Raw(Prop(objObj, objNode.Path(objNode.Path.Count - 1)))
+            If objVal Is Nothing Then Return Nothing
             For Each strCall In objNode.Calls
                 Dim strVal As String = Convert.ToString(objVal, CultureInfo.InvariantCulture)
                 Select Case strCall
@@ -277,7 +262,7 @@ Namespace StandIn.XeroOAuth2
             Return objVal
         End Function
 
-        Private Function Compare(strOp As String, objLeft As Object, objRight As Object) As Boolean
+        Private Shared Function Compare(strOp As String, objLeft As Object, objRight As Object) As Boolean
             If objLeft Is Nothing OrElse objRight Is Nothing Then
                 Dim blnBothNull As Boolean = objLeft Is Nothing AndAlso objRight Is Nothing
                 If strOp = "==" Then Return blnBothNull
@@ -286,22 +271,21 @@ Namespace StandIn.XeroOAuth2
             End If
             Dim intCmp As Integer
             If TypeOf objLeft Is Guid OrElse TypeOf objRight Is Guid Then
-                Dim guidL, guidR As Guid
-                If Not Guid.TryParse(objLeft.ToString(), guidL) OrElse Not Guid.TryParse(objRight.ToString(), guidR) Then Return strOp = "!="
-                intCmp = guidL.CompareTo(guidR)
+                Dim guidL As Guid? = ToGuid(objLeft), guidR As Guid? = ToGuid(objRight)
+                If Not guidL.HasValue OrElse Not guidR.HasValue Then Return strOp = "!="
+                intCmp = guidL.Value.CompareTo(guidR.Value)
             ElseIf TypeOf objLeft Is DateTime OrElse TypeOf objRight Is DateTime Then
-                Dim dtL, dtR As DateTime
-                If Not AsDate(objLeft, dtL) OrElse Not AsDate(objRight, dtR) Then Return strOp = "!="
-                intCmp = dtL.CompareTo(dtR)
+                Dim dtL As Date? = ToDate(objLeft), dtR As Date? = ToDate(objRight)
+                If Not dtL.HasValue OrElse Not dtR.HasValue Then Return strOp = "!="
+                intCmp = dtL.Value.CompareTo(dtR.Value)
             ElseIf TypeOf objLeft Is Decimal OrElse TypeOf objRight Is Decimal Then
-                Dim decL, decR As Decimal
-                If Not Decimal.TryParse(Convert.ToString(objLeft, CultureInfo.InvariantCulture), NumberStyles.Float, CultureInfo.InvariantCulture, decL) OrElse
-                   Not Decimal.TryParse(Convert.ToString(objRight, CultureInfo.InvariantCulture), NumberStyles.Float, CultureInfo.InvariantCulture, decR) Then Return strOp = "!="
-                intCmp = decL.CompareTo(decR)
+                Dim decL As Decimal? = ToDec(objLeft), decR As Decimal? = ToDec(objRight)
+                If Not decL.HasValue OrElse Not decR.HasValue Then Return strOp = "!="
+                intCmp = decL.Value.CompareTo(decR.Value)
             ElseIf TypeOf objLeft Is Boolean OrElse TypeOf objRight Is Boolean Then
                 intCmp = If(String.Equals(objLeft.ToString(), objRight.ToString(), StringComparison.OrdinalIgnoreCase), 0, 1)
             Else
-                intCmp = String.CompareOrdinal(objLeft.ToString(), objRight.ToString())
+                intCmp = String.CompareOrdinal(Convert.ToString(objLeft, CultureInfo.InvariantCulture), Convert.ToString(objRight, CultureInfo.InvariantCulture))
             End If
             Select Case strOp
                 Case "==" : Return intCmp = 0
@@ -312,14 +296,6 @@ Namespace StandIn.XeroOAuth2
                 Case "<" : Return intCmp < 0
             End Select
             Return False
-        End Function
-
-        Private Function AsDate(objVal As Object, ByRef dtResult As DateTime) As Boolean
-            If TypeOf objVal Is DateTime Then
-                dtResult = CDate(objVal)
-                Return True
-            End If
-            Return DateTime.TryParse(objVal.ToString(), CultureInfo.InvariantCulture, DateTimeStyles.RoundtripKind, dtResult)
         End Function
 
     End Class

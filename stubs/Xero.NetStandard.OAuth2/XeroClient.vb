@@ -53,7 +53,7 @@ Namespace Xero.NetStandard.OAuth2.Client
             Return clsTasks.Run(Function()
                                     clsTokenStore.CheckAccessToken(If(xeroToken Is Nothing, Nothing, xeroToken.AccessToken))
                                     Dim lstTenants As New List(Of Tenant)
-                                    For Each objOrg In clsStore.ListOrganisations()
+                                    For Each objOrg In clsTenants.ListOrganisations()
                                         lstTenants.Add(New Tenant With {
                                             .TenantId = objOrg.OrganisationID.Value,
                                             .TenantName = objOrg.Name,
