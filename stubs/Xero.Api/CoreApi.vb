@@ -1,6 +1,7 @@
 ' Stand-in for Xero.Api (older Xero OAuth 1.0 library): XeroCoreApi and its endpoints, reading and writing the organisation folder XERO_STANDIN_DIR/<consumer key>.
 Imports Newtonsoft.Json.Linq
 Imports StandIn.XeroApi
+Imports StandIn.XeroStore
 Imports Xero.Api.Core.Endpoints
 Imports Xero.Api.Core.Model
 Imports Xero.Api.Infrastructure.Exceptions
@@ -142,11 +143,7 @@ Namespace Xero.Api.Core.Endpoints
         End Function
 
         Public Function Find() As IEnumerable(Of TModel)
-            Dim colResult As New List(Of TModel)
-            For Each objRecord As JObject In Records()
-                If Matches(objRecord) AndAlso WhereFilter.Matches(m_strWhere, objRecord) Then colResult.Add(m_delFromJson(objRecord))
-            Next
-            Return colResult
+            Return Filter(Records().Where(AddressOf Matches), m_strWhere).Select(m_delFromJson).ToList()
         End Function
 
         ''' <summary>The record with this id, or Nothing.</summary>
@@ -220,27 +217,28 @@ Namespace Xero.Api.Core.Endpoints
 
         ''' <summary>Stores the option under the category (fresh TrackingOptionID) and returns it; the name must be new in the category.</summary>
         Public Function Add(item As [Option]) As [Option]
-            Dim colCategories As JArray = m_objStore.ReadList("TrackingCategories")
-            Dim objCategory As JObject = colCategories.OfType(Of JObject)().FirstOrDefault(Function(c) GuidOf(c, "TrackingCategoryID").Equals(m_guiCategory))
-            If objCategory Is Nothing Then
-                Throw New XeroApiException("NotFound", New Exception("The tracking category '" & m_guiCategory.ToString() & "' does not exist."))
-            End If
-            Dim colOptions As JArray = TryCast(Prop(objCategory, "Options"), JArray)
-            If colOptions Is Nothing Then
-                colOptions = New JArray()
-                objCategory("Options") = colOptions
-            End If
-            If String.IsNullOrWhiteSpace(item.Name) Then
-                Throw New ValidationException({New Global.Xero.Api.Infrastructure.Model.ValidationError With {.Message = "A tracking option must have a name."}})
-            End If
-            If colOptions.OfType(Of JObject)().Any(Function(o) String.Equals(Str(o, "Name"), item.Name, StringComparison.OrdinalIgnoreCase)) Then
-                Throw New ValidationException({New Global.Xero.Api.Infrastructure.Model.ValidationError With {.Message = "For each specified tracking option the name must be unique."}})
-            End If
             Dim objOption As New JObject
-            Put(objOption, "TrackingOptionID", Guid.NewGuid())
-            Put(objOption, "Name", item.Name)
-            colOptions.Add(objOption)
-            m_objStore.WriteList("TrackingCategories", colCategories)
+            m_objStore.Modify("TrackingCategories",
+                Sub(colCategories)
+                    Dim objCategory As JObject = colCategories.OfType(Of JObject)().FirstOrDefault(Function(c) GuidOf(c, "TrackingCategoryID").Equals(m_guiCategory))
+                    If objCategory Is Nothing Then
+                        Throw New XeroApiException("NotFound", New Exception("The tracking category '" & m_guiCategory.ToString() & "' does not exist."))
+                    End If
+                    Dim colOptions As JArray = TryCast(Prop(objCategory, "Options"), JArray)
+                    If colOptions Is Nothing Then
+                        colOptions = New JArray()
+                        objCategory("Options") = colOptions
+                    End If
+                    If String.IsNullOrWhiteSpace(item.Name) Then
+                        Throw New ValidationException({New Global.Xero.Api.Infrastructure.Model.ValidationError With {.Message = "A tracking option must have a name."}})
+                    End If
+                    If colOptions.OfType(Of JObject)().Any(Function(o) String.Equals(Str(o, "Name"), item.Name, StringComparison.OrdinalIgnoreCase)) Then
+                        Throw New ValidationException({New Global.Xero.Api.Infrastructure.Model.ValidationError With {.Message = "For each specified tracking option the name must be unique."}})
+                    End If
+                    Put(objOption, "TrackingOptionID", Guid.NewGuid())
+                    Put(objOption, "Name", item.Name)
+                    colOptions.Add(objOption)
+                End Sub)
             Return Mapper.OptionFromJson(objOption)
         End Function
 
@@ -326,11 +324,9 @@ Namespace Xero.Api.Core.Endpoints
 
         ''' <summary>Stores the journal (fresh ManualJournalID) and returns the stored record.</summary>
         Public Function Create(item As ManualJournal) As ManualJournal
-            Dim colRecords As JArray = m_objStore.ReadList("ManualJournals")
             Dim objRecord As JObject = Mapper.ManualJournalToJson(item)
             objRecord.AddFirst(New JProperty("ManualJournalID", Guid.NewGuid().ToString("D")))
-            colRecords.Add(objRecord)
-            m_objStore.WriteList("ManualJournals", colRecords)
+            m_objStore.Modify("ManualJournals", Sub(colRecords) colRecords.Add(objRecord))
             Return Mapper.ManualJournalFromJson(objRecord)
         End Function
     End Class

@@ -1,6 +1,7 @@
 ' Stand-in for Xero.Api (older Xero OAuth 1.0 library): AustralianPayroll and its endpoints (employees, timesheets, payroll calendars, pay items) on the organisation folder XERO_STANDIN_DIR/<consumer key>.
 Imports Newtonsoft.Json.Linq
 Imports StandIn.XeroApi
+Imports StandIn.XeroStore
 Imports Xero.Api.Core.Endpoints
 Imports Xero.Api.Infrastructure.Exceptions
 Imports Xero.Api.Infrastructure.Interfaces
@@ -92,24 +93,24 @@ Namespace Xero.Api.Payroll.Australia.Endpoints
             If Not blnKnown Then
                 Throw New ValidationException({New Global.Xero.Api.Infrastructure.Model.ValidationError With {.Message = "The employee '" & item.EmployeeId.ToString() & "' does not exist."}})
             End If
-            Dim colRecords As JArray = m_objStore.ReadList("Timesheets")
             Dim objRecord As New JObject
             Put(objRecord, "TimesheetID", Guid.NewGuid())
             Mapper.TimesheetToJson(item, objRecord)
-            colRecords.Add(objRecord)
-            m_objStore.WriteList("Timesheets", colRecords)
+            m_objStore.Modify("Timesheets", Sub(colRecords) colRecords.Add(objRecord))
             Return Mapper.TimesheetFromJson(objRecord)
         End Function
 
         ''' <summary>Replaces the stored timesheet's employee, dates, status and lines (found by Id) and returns it.</summary>
         Public Function Update(item As Timesheet) As Timesheet
-            Dim colRecords As JArray = m_objStore.ReadList("Timesheets")
-            Dim objRecord As JObject = colRecords.OfType(Of JObject)().FirstOrDefault(Function(r) GuidOf(r, "TimesheetID").Equals(item.Id))
-            If objRecord Is Nothing Then
-                Throw New XeroApiException("NotFound", New Exception("The timesheet '" & item.Id.ToString() & "' does not exist."))
-            End If
-            Mapper.TimesheetToJson(item, objRecord)
-            m_objStore.WriteList("Timesheets", colRecords)
+            Dim objRecord As JObject = Nothing
+            m_objStore.Modify("Timesheets",
+                Sub(colRecords)
+                    objRecord = colRecords.OfType(Of JObject)().FirstOrDefault(Function(r) GuidOf(r, "TimesheetID").Equals(item.Id))
+                    If objRecord Is Nothing Then
+                        Throw New XeroApiException("NotFound", New Exception("The timesheet '" & item.Id.ToString() & "' does not exist."))
+                    End If
+                    Mapper.TimesheetToJson(item, objRecord)
+                End Sub)
             Return Mapper.TimesheetFromJson(objRecord)
         End Function
     End Class

@@ -1,5 +1,6 @@
 ' Stand-in for Xero.Api (older Xero OAuth 1.0 library): validates and appends created documents (contact must exist, document numbers unique per type) to the organisation's JSON files.
 Imports Newtonsoft.Json.Linq
+Imports StandIn.XeroStore
 Imports Xero.Api.Infrastructure.Exceptions
 Imports Xero.Api.Infrastructure.Model
 
@@ -15,11 +16,16 @@ Namespace StandIn.XeroApi
         ''' Checks each new document (its Contact must name a stored contact by ContactID or, failing
         ''' that, by Name; when strNumberName is given its number must be unique among stored and new
         ''' documents of the same Type), then gives each a fresh id, appends them all and rewrites the
-        ''' file. Any problem: ValidationException with one ValidationError each, and nothing is stored.
+        ''' file under its lock. Any problem: ValidationException with one ValidationError each, and nothing is stored.
         ''' </summary>
         Friend Function CreateDocuments(objStore As OrgStore, strEntity As String, strIdName As String, strNumberName As String,
                                         strNumberLabel As String, colNew As List(Of JObject)) As List(Of JObject)
-            Dim colRecords As JArray = objStore.ReadList(strEntity)
+            objStore.Modify(strEntity, Sub(colRecords) AddDocuments(objStore, colRecords, strIdName, strNumberName, strNumberLabel, colNew))
+            Return colNew
+        End Function
+
+        Private Sub AddDocuments(objStore As OrgStore, colRecords As JArray, strIdName As String, strNumberName As String,
+                                 strNumberLabel As String, colNew As List(Of JObject))
             Dim colContacts As List(Of JObject) = objStore.ReadList("Contacts").OfType(Of JObject)().ToList()
             Dim colSeen As List(Of JObject) = colRecords.OfType(Of JObject)().ToList()
             Dim colErrors As New List(Of ValidationError)
@@ -63,9 +69,7 @@ Namespace StandIn.XeroApi
                 objDoc.AddFirst(New JProperty(strIdName, Guid.NewGuid().ToString("D")))
                 colRecords.Add(objDoc)
             Next
-            objStore.WriteList(strEntity, colRecords)
-            Return colNew
-        End Function
+        End Sub
 
     End Module
 

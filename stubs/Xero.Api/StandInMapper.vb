@@ -1,5 +1,6 @@
 ' Stand-in for Xero.Api (older Xero OAuth 1.0 library): maps the model classes to and from the store's Xero API JSON names (Number <-> InvoiceNumber, Id <-> InvoiceID, AccountsReceivable <-> "ACCREC", ...).
 Imports Newtonsoft.Json.Linq
+Imports StandIn.XeroStore
 Imports Xero.Api.Core.Model
 Imports Xero.Api.Core.Model.Types
 Imports Xero.Api.Payroll.Australia.Model.Types
