@@ -50,11 +50,14 @@ Public Class clsMyobAPI
     End Property
 
     ''' <summary>
-    ''' Keeps the company file and its sign-in for the calls that follow.
+    ''' Opens the company file with its sign-in through the API, so that a wrong sign-in, a missing
+    ''' company file or an unreachable API throws here, then keeps both for the calls that follow.
     ''' </summary>
     Public Function ConnectCompanyFile(cfCompanyFile As CompanyFile, strUserID As String, strPassword As String) As Boolean
+        Dim cfCredentials As New CompanyFileCredentials(strUserID, strPassword)
+        Call New CompanyFileService(m_apiConfiguration, Nothing, OAuthKeyService).Get(cfCompanyFile, cfCredentials)
         m_cfCompanyFile = cfCompanyFile
-        m_cfCredentials = New CompanyFileCredentials(strUserID, strPassword)
+        m_cfCredentials = cfCredentials
         Return True
     End Function
 

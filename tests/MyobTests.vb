@@ -85,15 +85,20 @@ Public Class MyobTests
     End Function
 
     <Theory>
-    <InlineData("file-uri", "")>
-    <InlineData("Acme", "Invalid URI: The format of the URI could not be determined.")>
-    Public Sub Connect_T1_OpensTheCompanyFileAndPostsNothing(strCompanyFile As String, strError As String)
+    <InlineData("file-uri", "pw", "")>
+    <InlineData("file-uri", "wrong", "Encountered a communication error (file://")>
+    <InlineData("missing-folder", "pw", "Encountered a communication error (file://")>
+    <InlineData("Acme", "pw", "Invalid URI: The format of the URI could not be determined.")>
+    Public Sub Connect_T1_OpensTheCompanyFileWithItsSignInAndPostsNothing(strCompanyFile As String, strPassword As String, strError As String)
         Dim strRoot As String = NewTempDir()
-        Dim strCf As String = SeedCompanyFile(strRoot)
-        WriteMyobSettings(strRoot, If(strCompanyFile = "file-uri", New Uri(strCf).AbsoluteUri, strCompanyFile))
+        Dim strCf As String = SeedCompanyFile(strRoot, "{""Username"":""Admin"",""Password"":""pw""}")
+        Dim strSetting As String = If(strCompanyFile = "file-uri", New Uri(strCf).AbsoluteUri,
+                                      If(strCompanyFile = "missing-folder", New Uri(strCf & "-gone").AbsoluteUri, strCompanyFile))
+        WriteMyobSettings(strRoot, strSetting, "MYOBUserID", "Admin", "MYOBPassword", strPassword)
         Dim objResult = RunProgram("-f """ & WriteJobXml(strRoot, SaleRow()) & """ -t 1")
-        Assert.Equal(strError, objResult.StdErr)
-        Assert.Equal(8, Directory.GetFiles(strCf).Length)
+        Assert.StartsWith(strError, objResult.StdErr)
+        Assert.Equal(strError = "", objResult.StdErr = "")
+        Assert.Equal(9, Directory.GetFiles(strCf).Length)
     End Sub
 
     <Fact>
@@ -196,13 +201,13 @@ Public Class MyobTests
 
     <Theory>
     <InlineData("Admin", "pw", "")>
-    <InlineData("Admin", "wrong", "The remote server returned an error: (401) Unauthorized.")>
+    <InlineData("Admin", "wrong", "Encountered a communication error (file://")>
     Public Sub CompanyFileSignIn_UsesTheSettingsUserAndPassword(strUser As String, strPassword As String, strError As String)
         Dim strRoot As String = NewTempDir()
         Dim strCf As String = SeedCompanyFile(strRoot, "{""Username"":""Admin"",""Password"":""pw""}")
         WriteMyobSettings(strRoot, New Uri(strCf).AbsoluteUri, "MYOBUserID", strUser, "MYOBPassword", strPassword)
         Dim objResult = RunProgram("-f """ & WriteJobXml(strRoot, SaleRow()) & """ -t 2")
-        Assert.Equal(strError, objResult.StdErr)
+        Assert.StartsWith(strError, objResult.StdErr)
         Assert.Equal(If(strError = "", 1, 0), Stored(strCf, "ItemInvoice").Count)
     End Sub
 

@@ -116,7 +116,7 @@ Namespace StandIn.MyobSdk
         ''' The folder of the company file, after the checks the API makes: signed in (cloud), the
         ''' folder exists (404), and the credentials match CompanyFile.json when it is present (401).
         ''' </summary>
-        Private Function OpenFolder(objConfig As IApiConfiguration, objKeyService As IOAuthKeyService, cf As CompanyFile, objCredentials As ICompanyFileCredentials) As String
+        Public Function OpenFolder(objConfig As IApiConfiguration, objKeyService As IOAuthKeyService, cf As CompanyFile, objCredentials As ICompanyFileCredentials) As String
             If cf Is Nothing OrElse cf.Uri Is Nothing Then Throw New ArgumentNullException("cf", "The company file has no Uri.")
             CheckSignedIn(objConfig, objKeyService, cf.Uri)
             If Not cf.Uri.IsFile Then Throw ConnectError(cf.Uri)

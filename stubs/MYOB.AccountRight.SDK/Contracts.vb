@@ -10,6 +10,10 @@ Namespace MYOB.AccountRight.SDK.Contracts
         Public Property Uri As Uri
     End Class
 
+    ''' <summary>What CompanyFileService.Get returns; the program reads none of its members.</summary>
+    Public Class CompanyFileWithResources
+    End Class
+
     ''' <summary>OAuth tokens from the sign-in service; ExpiresIn is in seconds from ReceivedTime.</summary>
     Public Class OAuthTokens
         Public Property AccessToken As String

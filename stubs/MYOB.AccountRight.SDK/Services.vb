@@ -43,6 +43,12 @@ Namespace MYOB.AccountRight.SDK.Services
         Public Function GetRange() As CompanyFile()
             Return CompanyFileStore.ListCompanyFiles(m_objConfiguration, m_objKeyService)
         End Function
+
+        ''' <summary>Opens one company file with its sign-in: 401 for a wrong sign-in, 404 for a missing folder.</summary>
+        Public Function [Get](companyFile As CompanyFile, credentials As ICompanyFileCredentials) As CompanyFileWithResources
+            CompanyFileStore.OpenFolder(m_objConfiguration, m_objKeyService, companyFile, credentials)
+            Return New CompanyFileWithResources
+        End Function
     End Class
 
 End Namespace
