@@ -535,7 +535,8 @@ TryAgain:
     ''' </summary>
     Function GetItemsByCode(ByVal strCode As String) As Item
         Try
-            Return m_xeroAPI.Items.Find().FirstOrDefault(Function(i) String.Equals(i.Code, strCode, StringComparison.OrdinalIgnoreCase))
+            Dim objItem As Item = m_xeroAPI.Items.Where(String.Format("Code.ToUpper()==""{0}""", strCode.ToUpper)).Find.FirstOrDefault
+            Return objItem
         Catch ex1 As ValidationException
             Throw ex1
         Catch ex2 As XeroApiException
@@ -550,7 +551,8 @@ TryAgain:
     ''' </summary>
     Function GetTaxRateByName(ByVal strName As String) As TaxRate
         Try
-            Return m_xeroAPI.TaxRates.Find().FirstOrDefault(Function(t) String.Equals(t.Name, strName, StringComparison.OrdinalIgnoreCase))
+            Dim objTaxRate As TaxRate = m_xeroAPI.TaxRates.Where(String.Format("Name.ToUpper()==""{0}""", strName.ToUpper)).Find.FirstOrDefault
+            Return objTaxRate
         Catch ex1 As ValidationException
             Throw ex1
         Catch ex2 As XeroApiException

@@ -168,15 +168,15 @@ Public Class ReckonTests
             lstMessages = CollectMessageBoxes(Sub() frm.btnReckonAccAllowAccess.PerformClick())
             Assert.Equal({"Could not open the Reckon Accounts company file '" & strCompany & ".missing': the file does not exist."}, lstMessages.ToArray())
 
-            ' frmHelp is modal: a timer inside its message loop reads and closes it.
+            ' frmHelp is modal: a timer inside its message loop reads it and clicks OK.
             Dim strTitle As String = Nothing
             Dim strText As String = Nothing
             Dim objTimer As New Timer With {.Interval = 100}
             AddHandler objTimer.Tick, Sub()
                                           For Each objHelp As frmHelp In Application.OpenForms.OfType(Of frmHelp)().ToList()
                                               strTitle = objHelp.Text
-                                              strText = objHelp.Controls.OfType(Of TextBox)().Single().Text
-                                              objHelp.Close()
+                                              strText = objHelp.txtHelp.Text
+                                              objHelp.btnOK.PerformClick()
                                           Next
                                       End Sub
             objTimer.Start()
