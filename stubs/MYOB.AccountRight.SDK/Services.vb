@@ -30,14 +30,50 @@ Namespace MYOB.AccountRight.SDK.Services
         End Function
     End Class
 
-    ''' <summary>Lists the company files: each sub-folder of the ApiBaseUrl folder is one.</summary>
-    Public Class CompanyFileService
-        Private m_objConfiguration As IApiConfiguration
-        Private m_objKeyService As IOAuthKeyService
+    ''' <summary>What every service holds: the configuration and the key service each call is checked against.</summary>
+    Public MustInherit Class ServiceBase
+        Protected ReadOnly m_objConfiguration As IApiConfiguration
+        Protected ReadOnly m_objKeyService As IOAuthKeyService
 
-        Public Sub New(configuration As IApiConfiguration, Optional webRequestFactory As IWebRequestFactory = Nothing, Optional keyService As IOAuthKeyService = Nothing)
+        Protected Sub New(configuration As IApiConfiguration, keyService As IOAuthKeyService)
             m_objConfiguration = configuration
             m_objKeyService = keyService
+        End Sub
+    End Class
+
+    ''' <summary>Reads the records of type T, held in the company file's T.json (named after the contract class).</summary>
+    Public MustInherit Class RangeService(Of T)
+        Inherits ServiceBase
+
+        Protected Sub New(configuration As IApiConfiguration, keyService As IOAuthKeyService)
+            MyBase.New(configuration, keyService)
+        End Sub
+
+        Public Function GetRange(cf As CompanyFile, queryString As String, credentials As ICompanyFileCredentials) As PagedCollection(Of T)
+            Return CompanyFileStore.GetRange(Of T)(m_objConfiguration, m_objKeyService, cf, queryString, credentials, GetType(T).Name)
+        End Function
+    End Class
+
+    ''' <summary>Posts documents of type T to the company file's T.json.</summary>
+    Public MustInherit Class InsertService(Of T)
+        Inherits ServiceBase
+
+        Protected Sub New(configuration As IApiConfiguration, keyService As IOAuthKeyService)
+            MyBase.New(configuration, keyService)
+        End Sub
+
+        ''' <summary>Stores the document with a new UID; returns the new record's location.</summary>
+        Public Function Insert(cf As CompanyFile, entity As T, credentials As ICompanyFileCredentials) As String
+            Return CompanyFileStore.Insert(m_objConfiguration, m_objKeyService, cf, entity, credentials, GetType(T).Name)
+        End Function
+    End Class
+
+    ''' <summary>Lists the company files: each sub-folder of the ApiBaseUrl folder is one.</summary>
+    Public Class CompanyFileService
+        Inherits ServiceBase
+
+        Public Sub New(configuration As IApiConfiguration, Optional webRequestFactory As IWebRequestFactory = Nothing, Optional keyService As IOAuthKeyService = Nothing)
+            MyBase.New(configuration, keyService)
         End Sub
 
         Public Function GetRange() As CompanyFile()
@@ -56,17 +92,11 @@ End Namespace
 Namespace MYOB.AccountRight.SDK.Services.Inventory
 
     Public Class ItemService
-        Private m_objConfiguration As IApiConfiguration
-        Private m_objKeyService As IOAuthKeyService
+        Inherits RangeService(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.Inventory.Item)
 
         Public Sub New(configuration As IApiConfiguration, Optional webRequestFactory As IWebRequestFactory = Nothing, Optional keyService As IOAuthKeyService = Nothing)
-            m_objConfiguration = configuration
-            m_objKeyService = keyService
+            MyBase.New(configuration, keyService)
         End Sub
-
-        Public Function GetRange(cf As CompanyFile, queryString As String, credentials As ICompanyFileCredentials) As PagedCollection(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.Inventory.Item)
-            Return CompanyFileStore.GetRange(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.Inventory.Item)(m_objConfiguration, m_objKeyService, cf, queryString, credentials, "Item")
-        End Function
     End Class
 
 End Namespace
@@ -74,59 +104,35 @@ End Namespace
 Namespace MYOB.AccountRight.SDK.Services.Contact
 
     Public Class CustomerService
-        Private m_objConfiguration As IApiConfiguration
-        Private m_objKeyService As IOAuthKeyService
+        Inherits RangeService(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.Contact.Customer)
 
         Public Sub New(configuration As IApiConfiguration, Optional webRequestFactory As IWebRequestFactory = Nothing, Optional keyService As IOAuthKeyService = Nothing)
-            m_objConfiguration = configuration
-            m_objKeyService = keyService
+            MyBase.New(configuration, keyService)
         End Sub
-
-        Public Function GetRange(cf As CompanyFile, queryString As String, credentials As ICompanyFileCredentials) As PagedCollection(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.Contact.Customer)
-            Return CompanyFileStore.GetRange(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.Contact.Customer)(m_objConfiguration, m_objKeyService, cf, queryString, credentials, "Customer")
-        End Function
     End Class
 
     Public Class SupplierService
-        Private m_objConfiguration As IApiConfiguration
-        Private m_objKeyService As IOAuthKeyService
+        Inherits RangeService(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.Contact.Supplier)
 
         Public Sub New(configuration As IApiConfiguration, Optional webRequestFactory As IWebRequestFactory = Nothing, Optional keyService As IOAuthKeyService = Nothing)
-            m_objConfiguration = configuration
-            m_objKeyService = keyService
+            MyBase.New(configuration, keyService)
         End Sub
-
-        Public Function GetRange(cf As CompanyFile, queryString As String, credentials As ICompanyFileCredentials) As PagedCollection(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.Contact.Supplier)
-            Return CompanyFileStore.GetRange(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.Contact.Supplier)(m_objConfiguration, m_objKeyService, cf, queryString, credentials, "Supplier")
-        End Function
     End Class
 
     Public Class EmployeeService
-        Private m_objConfiguration As IApiConfiguration
-        Private m_objKeyService As IOAuthKeyService
+        Inherits RangeService(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.Contact.Employee)
 
         Public Sub New(configuration As IApiConfiguration, Optional webRequestFactory As IWebRequestFactory = Nothing, Optional keyService As IOAuthKeyService = Nothing)
-            m_objConfiguration = configuration
-            m_objKeyService = keyService
+            MyBase.New(configuration, keyService)
         End Sub
-
-        Public Function GetRange(cf As CompanyFile, queryString As String, credentials As ICompanyFileCredentials) As PagedCollection(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.Contact.Employee)
-            Return CompanyFileStore.GetRange(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.Contact.Employee)(m_objConfiguration, m_objKeyService, cf, queryString, credentials, "Employee")
-        End Function
     End Class
 
     Public Class EmployeePayrollDetailsService
-        Private m_objConfiguration As IApiConfiguration
-        Private m_objKeyService As IOAuthKeyService
+        Inherits RangeService(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.Contact.EmployeePayrollDetails)
 
         Public Sub New(configuration As IApiConfiguration, Optional webRequestFactory As IWebRequestFactory = Nothing, Optional keyService As IOAuthKeyService = Nothing)
-            m_objConfiguration = configuration
-            m_objKeyService = keyService
+            MyBase.New(configuration, keyService)
         End Sub
-
-        Public Function GetRange(cf As CompanyFile, queryString As String, credentials As ICompanyFileCredentials) As PagedCollection(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.Contact.EmployeePayrollDetails)
-            Return CompanyFileStore.GetRange(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.Contact.EmployeePayrollDetails)(m_objConfiguration, m_objKeyService, cf, queryString, credentials, "EmployeePayrollDetails")
-        End Function
     End Class
 
 End Namespace
@@ -134,37 +140,25 @@ End Namespace
 Namespace MYOB.AccountRight.SDK.Services.GeneralLedger
 
     Public Class JobService
-        Private m_objConfiguration As IApiConfiguration
-        Private m_objKeyService As IOAuthKeyService
+        Inherits RangeService(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.GeneralLedger.Job)
 
         Public Sub New(configuration As IApiConfiguration, Optional webRequestFactory As IWebRequestFactory = Nothing, Optional keyService As IOAuthKeyService = Nothing)
-            m_objConfiguration = configuration
-            m_objKeyService = keyService
+            MyBase.New(configuration, keyService)
         End Sub
-
-        Public Function GetRange(cf As CompanyFile, queryString As String, credentials As ICompanyFileCredentials) As PagedCollection(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.GeneralLedger.Job)
-            Return CompanyFileStore.GetRange(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.GeneralLedger.Job)(m_objConfiguration, m_objKeyService, cf, queryString, credentials, "Job")
-        End Function
     End Class
 
     Public Class TaxCodeService
-        Private m_objConfiguration As IApiConfiguration
-        Private m_objKeyService As IOAuthKeyService
+        Inherits RangeService(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.GeneralLedger.TaxCode)
 
         Public Sub New(configuration As IApiConfiguration, Optional webRequestFactory As IWebRequestFactory = Nothing, Optional keyService As IOAuthKeyService = Nothing)
-            m_objConfiguration = configuration
-            m_objKeyService = keyService
+            MyBase.New(configuration, keyService)
         End Sub
-
-        Public Function GetRange(cf As CompanyFile, queryString As String, credentials As ICompanyFileCredentials) As PagedCollection(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.GeneralLedger.TaxCode)
-            Return CompanyFileStore.GetRange(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.GeneralLedger.TaxCode)(m_objConfiguration, m_objKeyService, cf, queryString, credentials, "TaxCode")
-        End Function
 
         ''' <summary>
         ''' Asynchronous form: runs on a pool thread and reports through onComplete (status OK and
         ''' the records) or onError (the company file URI and the exception).
         ''' </summary>
-        Public Sub GetRange(cf As CompanyFile, queryString As String, credentials As ICompanyFileCredentials,
+        Public Overloads Sub GetRange(cf As CompanyFile, queryString As String, credentials As ICompanyFileCredentials,
                             onComplete As Action(Of HttpStatusCode, PagedCollection(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.GeneralLedger.TaxCode)),
                             onError As Action(Of Uri, Exception), Optional eTag As String = Nothing)
             ThreadPool.QueueUserWorkItem(
@@ -182,17 +176,11 @@ Namespace MYOB.AccountRight.SDK.Services.GeneralLedger
     End Class
 
     Public Class AccountService
-        Private m_objConfiguration As IApiConfiguration
-        Private m_objKeyService As IOAuthKeyService
+        Inherits RangeService(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.GeneralLedger.Account)
 
         Public Sub New(configuration As IApiConfiguration, Optional webRequestFactory As IWebRequestFactory = Nothing, Optional keyService As IOAuthKeyService = Nothing)
-            m_objConfiguration = configuration
-            m_objKeyService = keyService
+            MyBase.New(configuration, keyService)
         End Sub
-
-        Public Function GetRange(cf As CompanyFile, queryString As String, credentials As ICompanyFileCredentials) As PagedCollection(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.GeneralLedger.Account)
-            Return CompanyFileStore.GetRange(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.GeneralLedger.Account)(m_objConfiguration, m_objKeyService, cf, queryString, credentials, "Account")
-        End Function
     End Class
 
 End Namespace
@@ -200,17 +188,11 @@ End Namespace
 Namespace MYOB.AccountRight.SDK.Services.PayrollCategory
 
     Public Class PayrollCategoryService
-        Private m_objConfiguration As IApiConfiguration
-        Private m_objKeyService As IOAuthKeyService
+        Inherits RangeService(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.PayrollCategory.PayrollCategory)
 
         Public Sub New(configuration As IApiConfiguration, Optional webRequestFactory As IWebRequestFactory = Nothing, Optional keyService As IOAuthKeyService = Nothing)
-            m_objConfiguration = configuration
-            m_objKeyService = keyService
+            MyBase.New(configuration, keyService)
         End Sub
-
-        Public Function GetRange(cf As CompanyFile, queryString As String, credentials As ICompanyFileCredentials) As PagedCollection(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.PayrollCategory.PayrollCategory)
-            Return CompanyFileStore.GetRange(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.PayrollCategory.PayrollCategory)(m_objConfiguration, m_objKeyService, cf, queryString, credentials, "PayrollCategory")
-        End Function
     End Class
 
 End Namespace
@@ -218,18 +200,11 @@ End Namespace
 Namespace MYOB.AccountRight.SDK.Services.Sale
 
     Public Class ItemInvoiceService
-        Private m_objConfiguration As IApiConfiguration
-        Private m_objKeyService As IOAuthKeyService
+        Inherits InsertService(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.Sale.ItemInvoice)
 
         Public Sub New(configuration As IApiConfiguration, Optional webRequestFactory As IWebRequestFactory = Nothing, Optional keyService As IOAuthKeyService = Nothing)
-            m_objConfiguration = configuration
-            m_objKeyService = keyService
+            MyBase.New(configuration, keyService)
         End Sub
-
-        ''' <summary>Stores the invoice with a new UID; returns the new record's location.</summary>
-        Public Function Insert(cf As CompanyFile, entity As Global.MYOB.AccountRight.SDK.Contracts.Version2.Sale.ItemInvoice, credentials As ICompanyFileCredentials) As String
-            Return CompanyFileStore.Insert(m_objConfiguration, m_objKeyService, cf, entity, credentials, "ItemInvoice")
-        End Function
     End Class
 
 End Namespace
@@ -237,45 +212,27 @@ End Namespace
 Namespace MYOB.AccountRight.SDK.Services.Purchase
 
     Public Class ItemPurchaseOrderService
-        Private m_objConfiguration As IApiConfiguration
-        Private m_objKeyService As IOAuthKeyService
+        Inherits InsertService(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.Purchase.ItemPurchaseOrder)
 
         Public Sub New(configuration As IApiConfiguration, Optional webRequestFactory As IWebRequestFactory = Nothing, Optional keyService As IOAuthKeyService = Nothing)
-            m_objConfiguration = configuration
-            m_objKeyService = keyService
+            MyBase.New(configuration, keyService)
         End Sub
-
-        Public Function Insert(cf As CompanyFile, entity As Global.MYOB.AccountRight.SDK.Contracts.Version2.Purchase.ItemPurchaseOrder, credentials As ICompanyFileCredentials) As String
-            Return CompanyFileStore.Insert(m_objConfiguration, m_objKeyService, cf, entity, credentials, "ItemPurchaseOrder")
-        End Function
     End Class
 
     Public Class ItemBillService
-        Private m_objConfiguration As IApiConfiguration
-        Private m_objKeyService As IOAuthKeyService
+        Inherits InsertService(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.Purchase.ItemBill)
 
         Public Sub New(configuration As IApiConfiguration, Optional webRequestFactory As IWebRequestFactory = Nothing, Optional keyService As IOAuthKeyService = Nothing)
-            m_objConfiguration = configuration
-            m_objKeyService = keyService
+            MyBase.New(configuration, keyService)
         End Sub
-
-        Public Function Insert(cf As CompanyFile, entity As Global.MYOB.AccountRight.SDK.Contracts.Version2.Purchase.ItemBill, credentials As ICompanyFileCredentials) As String
-            Return CompanyFileStore.Insert(m_objConfiguration, m_objKeyService, cf, entity, credentials, "ItemBill")
-        End Function
     End Class
 
     Public Class ServicePurchaseOrderService
-        Private m_objConfiguration As IApiConfiguration
-        Private m_objKeyService As IOAuthKeyService
+        Inherits InsertService(Of Global.MYOB.AccountRight.SDK.Contracts.Version2.Purchase.ServicePurchaseOrder)
 
         Public Sub New(configuration As IApiConfiguration, Optional webRequestFactory As IWebRequestFactory = Nothing, Optional keyService As IOAuthKeyService = Nothing)
-            m_objConfiguration = configuration
-            m_objKeyService = keyService
+            MyBase.New(configuration, keyService)
         End Sub
-
-        Public Function Insert(cf As CompanyFile, entity As Global.MYOB.AccountRight.SDK.Contracts.Version2.Purchase.ServicePurchaseOrder, credentials As ICompanyFileCredentials) As String
-            Return CompanyFileStore.Insert(m_objConfiguration, m_objKeyService, cf, entity, credentials, "ServicePurchaseOrder")
-        End Function
     End Class
 
 End Namespace
@@ -283,12 +240,10 @@ End Namespace
 Namespace MYOB.AccountRight.SDK.Services.Payroll
 
     Public Class TimesheetService
-        Private m_objConfiguration As IApiConfiguration
-        Private m_objKeyService As IOAuthKeyService
+        Inherits ServiceBase
 
         Public Sub New(configuration As IApiConfiguration, Optional webRequestFactory As IWebRequestFactory = Nothing, Optional keyService As IOAuthKeyService = Nothing)
-            m_objConfiguration = configuration
-            m_objKeyService = keyService
+            MyBase.New(configuration, keyService)
         End Sub
 
         ''' <summary>Stores the employee's timesheet for its period, replacing one already held for that period.</summary>
