@@ -12,6 +12,7 @@ Namespace StandIn.PAYSDOLib
     '''   "Employees": [{"Reference","Forename","Surname","Payments": [{"Reference","Units"}]}] }.
     ''' </summary>
     Friend NotInheritable Class PayrollStore
+        Inherits StandIn.SageJson.JsonStore
 
         Friend Const CompanyFileName As String = "payroll.json"
 
@@ -48,33 +49,6 @@ Namespace StandIn.PAYSDOLib
             File.Copy(strTemp, strFile, True)
             File.Delete(strTemp)
         End Sub
-
-        Friend Shared Function Text(objRecord As JObject, strName As String) As String
-            If objRecord Is Nothing Then Return ""
-            Dim objToken As JToken = objRecord.GetValue(strName, StringComparison.OrdinalIgnoreCase)
-            If objToken Is Nothing OrElse objToken.Type = JTokenType.Null Then Return ""
-            Return objToken.ToString()
-        End Function
-
-        ''' <summary>The named array of the record (created empty when missing), as a list of its objects.</summary>
-        Friend Shared Function List(objRecord As JObject, strName As String) As List(Of JObject)
-            Dim lstRecords As New List(Of JObject)
-            Dim objArray As JArray = TryCast(objRecord.GetValue(strName, StringComparison.OrdinalIgnoreCase), JArray)
-            If objArray Is Nothing Then Return lstRecords
-            For Each objToken As JToken In objArray
-                Dim objItem As JObject = TryCast(objToken, JObject)
-                If objItem IsNot Nothing Then lstRecords.Add(objItem)
-            Next
-            Return lstRecords
-        End Function
-
-        Friend Shared Function CheckUser(objCompany As JObject, strUser As String, strPassword As String) As Boolean
-            For Each objUser As JObject In List(objCompany, "Users")
-                If String.Equals(Text(objUser, "Name"), If(strUser, ""), StringComparison.OrdinalIgnoreCase) AndAlso
-                   Text(objUser, "Password") = If(strPassword, "") Then Return True
-            Next
-            Return False
-        End Function
 
     End Class
 

@@ -13,6 +13,7 @@ Namespace StandIn.SageDataObject240
     ''' Posted documents go to posted\&lt;Kind&gt;-&lt;number&gt;.json, one file per document.
     ''' </summary>
     Friend NotInheritable Class CompanyStore
+        Inherits StandIn.SageJson.JsonStore
 
         Friend Const CompanyFileName As String = "accounts.json"
         Friend Const PostedFolderName As String = "posted"
@@ -46,38 +47,12 @@ Namespace StandIn.SageDataObject240
             Return JObject.Parse(strText)
         End Function
 
-        Friend Shared Function Text(objRecord As JObject, strName As String) As String
-            If objRecord Is Nothing Then Return ""
-            Dim objToken As JToken = objRecord.GetValue(strName, StringComparison.OrdinalIgnoreCase)
-            If objToken Is Nothing OrElse objToken.Type = JTokenType.Null Then Return ""
-            Return objToken.ToString()
-        End Function
-
-        Friend Shared Function List(objCompany As JObject, strName As String) As List(Of JObject)
-            Dim lstRecords As New List(Of JObject)
-            Dim objArray As JArray = TryCast(objCompany.GetValue(strName, StringComparison.OrdinalIgnoreCase), JArray)
-            If objArray Is Nothing Then Return lstRecords
-            For Each objToken As JToken In objArray
-                Dim objRecord As JObject = TryCast(objToken, JObject)
-                If objRecord IsNot Nothing Then lstRecords.Add(objRecord)
-            Next
-            Return lstRecords
-        End Function
-
         ''' <summary>First record of the list whose field equals the value (ignoring case), or Nothing.</summary>
         Friend Shared Function FindRecord(objCompany As JObject, strList As String, strField As String, strValue As String) As JObject
             For Each objRecord As JObject In List(objCompany, strList)
                 If String.Equals(Text(objRecord, strField), strValue, StringComparison.OrdinalIgnoreCase) Then Return objRecord
             Next
             Return Nothing
-        End Function
-
-        Friend Shared Function CheckUser(objCompany As JObject, strUser As String, strPassword As String) As Boolean
-            For Each objUser As JObject In List(objCompany, "Users")
-                If String.Equals(Text(objUser, "Name"), If(strUser, ""), StringComparison.OrdinalIgnoreCase) AndAlso
-                   Text(objUser, "Password") = If(strPassword, "") Then Return True
-            Next
-            Return False
         End Function
 
         Friend Shared Function PostedFile(strFolder As String, strKind As String, strNumber As String) As String

@@ -48,16 +48,13 @@ Namespace SageDataObject240
 
     End Class
 
-    ''' <summary>The lines of an InvoicePost.</summary>
-    Public Class InvoiceItems
+    ''' <summary>The lines of a posting: Add gives a new line, AllFields their fields in order.</summary>
+    Public MustInherit Class PostItems(Of TItem As {PostItem, New})
 
-        Private ReadOnly m_lstItems As New List(Of InvoiceItem)
+        Private ReadOnly m_lstItems As New List(Of TItem)
 
-        Friend Sub New()
-        End Sub
-
-        Public Function Add() As InvoiceItem
-            Dim oItem As New InvoiceItem
+        Public Function Add() As TItem
+            Dim oItem As New TItem
             m_lstItems.Add(oItem)
             Return oItem
         End Function
@@ -68,13 +65,10 @@ Namespace SageDataObject240
 
     End Class
 
-    ''' <summary>One invoice line.</summary>
-    Public Class InvoiceItem
+    ''' <summary>One line of a posting.</summary>
+    Public MustInherit Class PostItem
 
         Private ReadOnly m_oFields As New Fields
-
-        Friend Sub New()
-        End Sub
 
         Public ReadOnly Property Fields As Fields
             Get
@@ -82,6 +76,20 @@ Namespace SageDataObject240
             End Get
         End Property
 
+    End Class
+
+    ''' <summary>The lines of an InvoicePost.</summary>
+    Public Class InvoiceItems
+        Inherits PostItems(Of InvoiceItem)
+
+        Friend Sub New()
+        End Sub
+
+    End Class
+
+    ''' <summary>One invoice line.</summary>
+    Public Class InvoiceItem
+        Inherits PostItem
     End Class
 
     ''' <summary>A purchase order (account from "Suppliers"), stored as posted\PurchaseOrder-n.json keyed by ORDER_NUMBER.</summary>
@@ -116,38 +124,16 @@ Namespace SageDataObject240
 
     ''' <summary>The lines of a PopPost.</summary>
     Public Class PopItems
-
-        Private ReadOnly m_lstItems As New List(Of PopItem)
+        Inherits PostItems(Of PopItem)
 
         Friend Sub New()
         End Sub
-
-        Public Function Add() As PopItem
-            Dim oItem As New PopItem
-            m_lstItems.Add(oItem)
-            Return oItem
-        End Function
-
-        Friend Function AllFields() As List(Of Fields)
-            Return m_lstItems.ConvertAll(Function(oItem) oItem.Fields)
-        End Function
 
     End Class
 
     ''' <summary>One purchase order line.</summary>
     Public Class PopItem
-
-        Private ReadOnly m_oFields As New Fields
-
-        Friend Sub New()
-        End Sub
-
-        Public ReadOnly Property Fields As Fields
-            Get
-                Return m_oFields
-            End Get
-        End Property
-
+        Inherits PostItem
     End Class
 
 End Namespace
