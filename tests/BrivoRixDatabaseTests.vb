@@ -36,21 +36,23 @@ Public Module BrivoRixDb
         Using cn As New SqlConnection(ConnectionString)
             cn.Open()
             Using cmd As New SqlCommand(strSql, cn)
-                For i As Integer = 0 To aValues.Length - 1
-                    cmd.Parameters.AddWithValue("@p" & i, If(aValues(i), DBNull.Value))
-                Next
+                BindValues(cmd, aValues)
                 Return cmd.ExecuteScalar()
             End Using
         End Using
     End Function
 
+    Private Sub BindValues(cmd As SqlCommand, aValues() As Object)
+        For i As Integer = 0 To aValues.Length - 1
+            cmd.Parameters.AddWithValue("@p" & i, If(aValues(i), DBNull.Value))
+        Next
+    End Sub
+
     Public Function Query(strSql As String, ParamArray aValues() As Object) As DataTable
         Using cn As New SqlConnection(ConnectionString)
             cn.Open()
             Using cmd As New SqlCommand(strSql, cn)
-                For i As Integer = 0 To aValues.Length - 1
-                    cmd.Parameters.AddWithValue("@p" & i, If(aValues(i), DBNull.Value))
-                Next
+                BindValues(cmd, aValues)
                 Dim dt As New DataTable
                 Using da As New SqlDataAdapter(cmd)
                     da.Fill(dt)
