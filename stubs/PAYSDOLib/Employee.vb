@@ -4,35 +4,51 @@ Imports StandIn.PAYSDOLib
 
 Namespace PAYSDOLib
 
-    ''' <summary>The employee list, positioned by MoveTo (0-based; a bad index throws).</summary>
-    Public Class Employee
+    ''' <summary>A list of payroll.json records, positioned by MoveTo (0-based; a bad index throws).</summary>
+    Public MustInherit Class RecordList
 
-        Private ReadOnly m_oConnection As Connection
-        Private ReadOnly m_lstEmployees As List(Of JObject)
-        Private m_intIndex As Integer = -1
+        Private ReadOnly m_strName As String
+        Private ReadOnly m_strPlural As String
+        Protected m_lstRecords As List(Of JObject)
+        Protected m_intIndex As Integer = -1
 
-        Friend Sub New(oConnection As Connection, lstEmployees As List(Of JObject))
-            m_oConnection = oConnection
-            m_lstEmployees = lstEmployees
+        ''' <summary>strName ("Employee payment") and strPlural ("payments") word the errors.</summary>
+        Friend Sub New(strName As String, strPlural As String, lstRecords As List(Of JObject))
+            m_strName = strName
+            m_strPlural = strPlural
+            m_lstRecords = lstRecords
         End Sub
 
         Public ReadOnly Property Count As Integer
             Get
-                Return m_lstEmployees.Count
+                Return m_lstRecords.Count
             End Get
         End Property
 
         Public Sub MoveTo(intIndex As Integer)
-            If intIndex < 0 OrElse intIndex >= m_lstEmployees.Count Then
-                Throw ErrorState.Raise(ErrorState.BadIndex, "Employee index " & intIndex & " is out of range (" & m_lstEmployees.Count & " employees).")
+            If intIndex < 0 OrElse intIndex >= m_lstRecords.Count Then
+                Throw ErrorState.Raise(ErrorState.BadIndex, m_strName & " index " & intIndex & " is out of range (" & m_lstRecords.Count & " " & m_strPlural & ").")
             End If
             m_intIndex = intIndex
         End Sub
 
-        Private Function Current() As JObject
-            If m_intIndex < 0 Then Throw ErrorState.Raise(ErrorState.NoRecord, "No employee is selected (call MoveTo first).")
-            Return m_lstEmployees(m_intIndex)
+        Protected Function Current() As JObject
+            If m_intIndex < 0 Then Throw ErrorState.Raise(ErrorState.NoRecord, "No " & m_strName.ToLowerInvariant() & " is selected (call MoveTo first).")
+            Return m_lstRecords(m_intIndex)
         End Function
+
+    End Class
+
+    ''' <summary>The employee list.</summary>
+    Public Class Employee
+        Inherits RecordList
+
+        Private ReadOnly m_oConnection As Connection
+
+        Friend Sub New(oConnection As Connection, lstEmployees As List(Of JObject))
+            MyBase.New("Employee", "employees", lstEmployees)
+            m_oConnection = oConnection
+        End Sub
 
         Public ReadOnly Property Forename As String
             Get
@@ -83,34 +99,14 @@ Namespace PAYSDOLib
         Default Property Item(intIndex As Integer) As Object
     End Interface
 
-    ''' <summary>An employee's payment elements, positioned by MoveTo (0-based; a bad index throws).</summary>
+    ''' <summary>An employee's payment elements.</summary>
     Public Class EmployeePayment
+        Inherits RecordList
         Implements IEmployeePayment
 
-        Private ReadOnly m_lstPayments As List(Of JObject)
-        Private m_intIndex As Integer = -1
-
         Friend Sub New(lstPayments As List(Of JObject))
-            m_lstPayments = lstPayments
+            MyBase.New("Employee payment", "payments", lstPayments)
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return m_lstPayments.Count
-            End Get
-        End Property
-
-        Public Sub MoveTo(intIndex As Integer)
-            If intIndex < 0 OrElse intIndex >= m_lstPayments.Count Then
-                Throw ErrorState.Raise(ErrorState.BadIndex, "Employee payment index " & intIndex & " is out of range (" & m_lstPayments.Count & " payments).")
-            End If
-            m_intIndex = intIndex
-        End Sub
-
-        Private Function Current() As JObject
-            If m_intIndex < 0 Then Throw ErrorState.Raise(ErrorState.NoRecord, "No employee payment is selected (call MoveTo first).")
-            Return m_lstPayments(m_intIndex)
-        End Function
 
         ''' <summary>Reference of the company payment type this element pays.</summary>
         Public ReadOnly Property Reference As String
@@ -141,36 +137,22 @@ Namespace PAYSDOLib
 
     End Class
 
-    ''' <summary>The company's payment types, positioned by MoveTo (0-based) or MoveToReference.</summary>
+    ''' <summary>The company's payment types, positioned by MoveTo or MoveToReference.</summary>
     Public Class Payment
-
-        Private m_lstPayments As New List(Of JObject)
-        Private m_intIndex As Integer = -1
+        Inherits RecordList
 
         Public Sub New()
+            MyBase.New("Payment", "payments", New List(Of JObject))
         End Sub
 
         Friend Sub Fill(lstPayments As List(Of JObject))
-            m_lstPayments = lstPayments
+            m_lstRecords = lstPayments
             m_intIndex = -1
-        End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return m_lstPayments.Count
-            End Get
-        End Property
-
-        Public Sub MoveTo(intIndex As Integer)
-            If intIndex < 0 OrElse intIndex >= m_lstPayments.Count Then
-                Throw ErrorState.Raise(ErrorState.BadIndex, "Payment index " & intIndex & " is out of range (" & m_lstPayments.Count & " payments).")
-            End If
-            m_intIndex = intIndex
         End Sub
 
         ''' <summary>Positions on the payment type with that Reference; False (and no position) when there is none.</summary>
         Public Function MoveToReference(strReference As String) As Boolean
-            m_intIndex = m_lstPayments.FindIndex(Function(objX) String.Equals(PayrollStore.Text(objX, "Reference"), If(strReference, "").Trim(), StringComparison.OrdinalIgnoreCase))
+            m_intIndex = m_lstRecords.FindIndex(Function(objX) String.Equals(PayrollStore.Text(objX, "Reference"), If(strReference, "").Trim(), StringComparison.OrdinalIgnoreCase))
             If m_intIndex < 0 Then
                 ErrorState.Raise(ErrorState.NoRecord, "Payment reference '" & strReference & "' not found.")
                 Return False
@@ -182,7 +164,7 @@ Namespace PAYSDOLib
         Public ReadOnly Property Description As String
             Get
                 If m_intIndex < 0 Then Return ""
-                Return PayrollStore.Text(m_lstPayments(m_intIndex), "Description")
+                Return PayrollStore.Text(m_lstRecords(m_intIndex), "Description")
             End Get
         End Property
 
