@@ -239,7 +239,8 @@ Public Class BrivoRixService
 
             Dim datCurrentTime As Date = DateTime.Now
             Dim strCurrentTime = datCurrentTime.ToString("hh:mm tt")
-            Dim datLastSyncedTime As Date = Date.Parse(g_AppSettings.BrivoRixLastSyncedData)
+            Dim datLastSyncedTime As Date = Date.MinValue
+            Date.TryParseExact(g_AppSettings.BrivoRixLastSyncedData, "dd/MM/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.CurrentCulture, System.Globalization.DateTimeStyles.None, datLastSyncedTime)
 
             Dim strLastSyncSTime = g_AppSettings.BrivoRixSyncScheduleTime
 
