@@ -1,4 +1,5 @@
 Imports System.Data.SqlClient
+Imports System.Text.RegularExpressions
 
 Partial Friend NotInheritable Class clsDbSMSalesInvoice
 	''' <summary>Returns the data set filled with rows from table "SalesInvoice" whose data matches the aspParams</summary>
@@ -103,16 +104,17 @@ Partial Friend NotInheritable Class clsDbSMSalesInvoice
 				lstrSql = lstrSql & " WHERE " & Join(lstrWhereClauses.ToArray, " AND ")
 			End If
 
-			' Only these four sequences are rejected. Everything else is appended verbatim
-			' after ORDER BY, so callers must pass a plain column list such as "[InvoiceDate]
-			' DESC, [Name]". The ArgumentException is caught by the handler below and reaches
-			' the caller wrapped in ApplicationException.
-			If strOrderBy IsNot Nothing AndAlso (strOrderBy.Contains(";") OrElse strOrderBy.Contains("'") OrElse strOrderBy.Contains("--") OrElse strOrderBy.Contains("/*")) Then
+			' Only a plain column list such as "[InvoiceDate] DESC, [Name]" is appended after
+			' ORDER BY; anything else is rejected. The ArgumentException is caught by the
+			' handler below and reaches the caller wrapped in ApplicationException.
+			If strOrderBy IsNot Nothing AndAlso Not Regex.IsMatch(strOrderBy, "^\s*((\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?(\s*,\s*(\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?)*)?\s*$", RegexOptions.IgnoreCase) Then
 				Throw New ArgumentException("Invalid sort expression: " & strOrderBy)
 			End If
 			' The sort is appended after the WHERE clause because SQL requires ORDER BY to
 			' come last.
-			lstrSql &= " ORDER BY " & strOrderBy
+			If Not String.IsNullOrEmpty(strOrderBy) Then
+				lstrSql &= " ORDER BY " & strOrderBy
+			End If
 
 			' Create the command and parameters
 			Using scmCommand As New SqlCommand(lstrSql, scConnection, stTransaction)
@@ -394,7 +396,7 @@ Partial Friend NotInheritable Class clsDbSMSalesInvoice
 		Try
 			' The sort text is checked before anything else, so a rejected expression never
 			' opens a connection.
-			If strOrderBy IsNot Nothing AndAlso (strOrderBy.Contains(";") OrElse strOrderBy.Contains("'") OrElse strOrderBy.Contains("--") OrElse strOrderBy.Contains("/*")) Then
+			If strOrderBy IsNot Nothing AndAlso Not Regex.IsMatch(strOrderBy, "^\s*((\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?(\s*,\s*(\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?)*)?\s*$", RegexOptions.IgnoreCase) Then
 				Throw New ArgumentException("Invalid sort expression: " & strOrderBy)
 			End If
 			' Define the sql command to get all table rows.
@@ -403,8 +405,10 @@ Partial Friend NotInheritable Class clsDbSMSalesInvoice
 			& "[OrderCategory], [CurrencyID], [ExchangeRateDate], [ExchangeRate], [PaymentTermsID], " _
 			& "[PaymentDueBy], [TaxCodeID], [ContractID], [Notes], [Exported], [ExportedBy], " _
 			& "[ExportedOn], [CreatedBy], [CreatedOn], [UpdatedBy], [UpdatedOn], [Version], " _
-			& "[PaymentReceived], [PaymentReceivedBy], [PaymentReceivedOn] FROM [SalesInvoice]" _
-			& " ORDER BY " & strOrderBy
+			& "[PaymentReceived], [PaymentReceivedBy], [PaymentReceivedOn] FROM [SalesInvoice]"
+			If Not String.IsNullOrEmpty(strOrderBy) Then
+				lstrSql &= " ORDER BY " & strOrderBy
+			End If
 			' Create the data connection
 			Using scConnection As New SqlConnection(g_strConnectionStringBrivoRix)
 				' The command has no parameters; the whole table is read in the requested
@@ -510,12 +514,14 @@ Partial Friend NotInheritable Class clsDbSMSalesInvoice
 			End If
 			' The check runs after the WHERE clause is built but before the connection opens,
 			' so a rejected sort costs no server call.
-			If strOrderBy IsNot Nothing AndAlso (strOrderBy.Contains(";") OrElse strOrderBy.Contains("'") OrElse strOrderBy.Contains("--") OrElse strOrderBy.Contains("/*")) Then
+			If strOrderBy IsNot Nothing AndAlso Not Regex.IsMatch(strOrderBy, "^\s*((\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?(\s*,\s*(\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?)*)?\s*$", RegexOptions.IgnoreCase) Then
 				Throw New ArgumentException("Invalid sort expression: " & strOrderBy)
 			End If
 			' The sort text follows the WHERE clause; a missing parameter list just leaves the
 			' ORDER BY directly after FROM.
-			lstrSql = lstrSql & " ORDER BY " & strOrderBy
+			If Not String.IsNullOrEmpty(strOrderBy) Then
+				lstrSql = lstrSql & " ORDER BY " & strOrderBy
+			End If
 			' Create the data connection
 			Using scConnection As New SqlConnection(g_strConnectionStringBrivoRix)
 				scConnection.Open()
@@ -626,10 +632,12 @@ Partial Friend NotInheritable Class clsDbSMSalesInvoice
 			If lstrWhereClauses.Count > 0 Then
 				lstrSql = lstrSql & " WHERE " & Join(lstrWhereClauses.ToArray, " AND ")
 			End If
-			If strOrderBy IsNot Nothing AndAlso (strOrderBy.Contains(";") OrElse strOrderBy.Contains("'") OrElse strOrderBy.Contains("--") OrElse strOrderBy.Contains("/*")) Then
+			If strOrderBy IsNot Nothing AndAlso Not Regex.IsMatch(strOrderBy, "^\s*((\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?(\s*,\s*(\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?)*)?\s*$", RegexOptions.IgnoreCase) Then
 				Throw New ArgumentException("Invalid sort expression: " & strOrderBy)
 			End If
-			lstrSql = lstrSql & " ORDER BY " & strOrderBy
+			If Not String.IsNullOrEmpty(strOrderBy) Then
+				lstrSql = lstrSql & " ORDER BY " & strOrderBy
+			End If
 			' Create the data connection
 			Using scConnection As New SqlConnection(g_strConnectionStringBrivoRix)
 				' The connection is opened only after the SQL text is complete and validated.
