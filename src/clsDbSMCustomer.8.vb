@@ -677,8 +677,9 @@ Partial Friend NotInheritable Class clsDbSMCustomer
   ' Accepts only sort expressions made of column names, each with an optional ASC or DESC.
   Private Shared Function CheckedCustomerOrderBy(strOrderBy As String) As String
 
+    ' An empty sort expression gives a valid ORDER BY that leaves the row order undefined.
     If String.IsNullOrEmpty(strOrderBy) Then
-      Return strOrderBy
+      Return "(SELECT NULL)"
     End If
 
     ' A name is either a bracketed identifier that contains no '[' or ']', or a plain identifier
