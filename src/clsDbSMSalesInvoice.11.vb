@@ -458,15 +458,14 @@ Partial Friend NotInheritable Class clsDbSMSalesInvoice
 
 	''' <summary>Allows only column names, brackets, dots, commas and sort keywords in an ORDER BY clause</summary>
 	Private Shared Function CheckedOrderBy(ByVal strOrderBy As String) As String
-		' Null or empty input is returned unchanged and the caller still appends it after " ORDER
-		' BY ", so every sort overload needs a non-empty sort string to build a complete
-		' statement.
-		If String.IsNullOrEmpty(strOrderBy) Then Return strOrderBy
-		' The pattern allows only letters, digits, underscores, square brackets, dots, commas and
-		' whitespace. Sort words such as ASC and DESC pass because they are plain words.
-		' "[InvoiceDate] DESC, [Name]" passes, while anything with a semicolon, quote, parenthesis
-		' or hyphen is rejected, so function calls and expressions cannot be used as sort keys.
-		If Not Regex.IsMatch(strOrderBy, "^[\w\[\]\.\s,]*$") Then
+		' Null or empty input gives a valid ORDER BY that leaves the row order undefined.
+		If String.IsNullOrEmpty(strOrderBy) Then Return "(SELECT NULL)"
+		' The pattern allows only column names, plain or in square brackets and joined by dots,
+		' each optionally followed by ASC or DESC, separated by commas.
+		' "[InvoiceDate] DESC, [Name]" passes, while anything with a semicolon, quote, parenthesis,
+		' hyphen or a further word is rejected, so function calls, expressions and other
+		' statements cannot be used as sort keys.
+		If Not Regex.IsMatch(strOrderBy, "^\s*((\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?(\s*,\s*(\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?)*)?\s*$", RegexOptions.IgnoreCase) Then
 			Throw New ApplicationException("Invalid ORDER BY clause: " & strOrderBy)
 		End If
 		Return strOrderBy

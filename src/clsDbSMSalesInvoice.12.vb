@@ -737,18 +737,18 @@ Partial Friend NotInheritable Class clsDbSMSalesInvoice
     ''' Accepts an ORDER BY list made only of column names, brackets, dots, commas and spaces.
     ''' </summary>
     Private Shared Function CheckSalesInvoiceOrderBy(ByVal strOrderBy As String) As String
-        ' The pattern admits letters, digits and underscore (\w in .NET also matches non-Latin
-        ' letters), whitespace, square brackets, dots and commas. "[InvoiceDate] DESC, [Name]"
-        ' passes, while any quote, semicolon, hyphen or parenthesis is rejected. A Nothing
-        ' argument skips the test and is returned as it is.
-        If strOrderBy IsNot Nothing AndAlso Not Regex.IsMatch(strOrderBy, "^[\w\s\[\]\.,]*$") Then
+        ' The pattern admits column names, plain or in square brackets and joined by dots, each
+        ' optionally followed by ASC or DESC, separated by commas. "[InvoiceDate] DESC, [Name]"
+        ' passes, while any quote, semicolon, hyphen, parenthesis or further word is rejected.
+        ' A Nothing argument skips the test.
+        If strOrderBy IsNot Nothing AndAlso Not Regex.IsMatch(strOrderBy, "^\s*((\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?(\s*,\s*(\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?)*)?\s*$", RegexOptions.IgnoreCase) Then
             ' This is thrown inside the caller's Try, so the caller's general Catch wraps it in a
             ' second ApplicationException whose text repeats this message.
             Throw New ApplicationException("Invalid ORDER BY clause: " & strOrderBy)
         End If
-        ' Every caller appends this result directly after "ORDER BY ", so it must name at least
-        ' one column. An empty string or Nothing passes this function but leaves the clause with
-        ' no column list, and the server refuses that when the query runs.
+        ' Every caller appends this result directly after "ORDER BY ", so an empty string or
+        ' Nothing gives a valid ORDER BY that leaves the row order undefined.
+        If String.IsNullOrEmpty(strOrderBy) Then Return "(SELECT NULL)"
         Return strOrderBy
     End Function
 End Class

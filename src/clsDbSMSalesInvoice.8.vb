@@ -95,7 +95,7 @@ Partial Friend NotInheritable Class clsDbSMSalesInvoice
 		' the one in GetDataSet().
 		Try
 			'Reject order by expressions that are not a plain field list
-			If strOrderBy Is Nothing OrElse Not Regex.IsMatch(strOrderBy, "^[\w\s\[\],.]*$") Then
+			If strOrderBy Is Nothing OrElse Not Regex.IsMatch(strOrderBy, "^\s*((\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?(\s*,\s*(\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?)*)?\s*$", RegexOptions.IgnoreCase) Then
 				' This is thrown inside the Try, so the caller receives it wrapped by the general
 				' catch below. The caller gets an ApplicationException whose inner exception
 				' carries this message.
@@ -103,7 +103,10 @@ Partial Friend NotInheritable Class clsDbSMSalesInvoice
 			End If
 
 			'Build the SQL query
-			strSQL = "SELECT [SalesInvoiceID], [Name], [Description], [SalesInvoiceTypeID], [InvoiceDate], [StatusID], [CustomerID], [CustomerBillingAddressID], [CustomerReference], [OrderCategory], [CurrencyID], [ExchangeRateDate], [ExchangeRate], [PaymentTermsID], [PaymentDueBy], [TaxCodeID], [ContractID], [Notes], [Exported], [ExportedBy], [ExportedOn], [CreatedBy], [CreatedOn], [UpdatedBy], [UpdatedOn], [Version], [PaymentReceived], [PaymentReceivedBy], [PaymentReceivedOn] FROM [SalesInvoice] ORDER BY " & strOrderBy
+			strSQL = "SELECT [SalesInvoiceID], [Name], [Description], [SalesInvoiceTypeID], [InvoiceDate], [StatusID], [CustomerID], [CustomerBillingAddressID], [CustomerReference], [OrderCategory], [CurrencyID], [ExchangeRateDate], [ExchangeRate], [PaymentTermsID], [PaymentDueBy], [TaxCodeID], [ContractID], [Notes], [Exported], [ExportedBy], [ExportedOn], [CreatedBy], [CreatedOn], [UpdatedBy], [UpdatedOn], [Version], [PaymentReceived], [PaymentReceivedBy], [PaymentReceivedOn] FROM [SalesInvoice]"
+			If strOrderBy.Trim.Length > 0 Then
+				strSQL &= " ORDER BY " & strOrderBy
+			End If
 
 			'Use a database connection
 			Using sqlConnection As New SqlConnection(g_strConnectionStringBrivoRix)
@@ -289,14 +292,16 @@ Partial Friend NotInheritable Class clsDbSMSalesInvoice
 			End If
 
 			'Reject order by expressions that are not a plain field list
-			If strOrderBy Is Nothing OrElse Not Regex.IsMatch(strOrderBy, "^[\w\s\[\],.]*$") Then
+			If strOrderBy Is Nothing OrElse Not Regex.IsMatch(strOrderBy, "^\s*((\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?(\s*,\s*(\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?)*)?\s*$", RegexOptions.IgnoreCase) Then
 				' As in GetDataSetSort(strOrderBy), Nothing is refused here, while an empty string
-				' gets past the pattern and fails at the server instead.
+				' leaves the rows unsorted.
 				Throw New ApplicationException("Invalid order by expression: " & strOrderBy)
 			End If
 
 			'Add the order by list
-			strSQL = strSQL & " ORDER BY " & strOrderBy
+			If strOrderBy.Trim.Length > 0 Then
+				strSQL = strSQL & " ORDER BY " & strOrderBy
+			End If
 
 			'Use a database connection
 			Using sqlConnection As New SqlConnection(g_strConnectionStringBrivoRix)
@@ -490,12 +495,14 @@ Partial Friend NotInheritable Class clsDbSMSalesInvoice
 			End If
 
 			'Reject order by expressions that are not a plain field list
-			If strOrderBy Is Nothing OrElse Not Regex.IsMatch(strOrderBy, "^[\w\s\[\],.]*$") Then
+			If strOrderBy Is Nothing OrElse Not Regex.IsMatch(strOrderBy, "^\s*((\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?(\s*,\s*(\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?)*)?\s*$", RegexOptions.IgnoreCase) Then
 				Throw New ApplicationException("Invalid order by expression: " & strOrderBy)
 			End If
 
 			'Add the order by list
-			strSQL = strSQL & " ORDER BY " & strOrderBy
+			If strOrderBy.Trim.Length > 0 Then
+				strSQL = strSQL & " ORDER BY " & strOrderBy
+			End If
 
 			'Use a database connection
 			Using sqlConnection As New SqlConnection(g_strConnectionStringBrivoRix)
@@ -629,12 +636,15 @@ Partial Friend NotInheritable Class clsDbSMSalesInvoice
 		' sort only affects the result if more than one row shares that ID.
 		Try
 			'Reject order by expressions that are not a plain field list
-			If strOrderBy Is Nothing OrElse Not Regex.IsMatch(strOrderBy, "^[\w\s\[\],.]*$") Then
+			If strOrderBy Is Nothing OrElse Not Regex.IsMatch(strOrderBy, "^\s*((\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?(\s*,\s*(\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?)*)?\s*$", RegexOptions.IgnoreCase) Then
 				Throw New ApplicationException("Invalid order by expression: " & strOrderBy)
 			End If
 
 			'Build the SQL query
-			strSQL = "SELECT [SalesInvoiceID], [Name], [Description], [SalesInvoiceTypeID], [InvoiceDate], [StatusID], [CustomerID], [CustomerBillingAddressID], [CustomerReference], [OrderCategory], [CurrencyID], [ExchangeRateDate], [ExchangeRate], [PaymentTermsID], [PaymentDueBy], [TaxCodeID], [ContractID], [Notes], [Exported], [ExportedBy], [ExportedOn], [CreatedBy], [CreatedOn], [UpdatedBy], [UpdatedOn], [Version], [PaymentReceived], [PaymentReceivedBy], [PaymentReceivedOn] FROM [SalesInvoice] WHERE [SalesInvoiceID] = @SalesInvoiceID ORDER BY " & strOrderBy
+			strSQL = "SELECT [SalesInvoiceID], [Name], [Description], [SalesInvoiceTypeID], [InvoiceDate], [StatusID], [CustomerID], [CustomerBillingAddressID], [CustomerReference], [OrderCategory], [CurrencyID], [ExchangeRateDate], [ExchangeRate], [PaymentTermsID], [PaymentDueBy], [TaxCodeID], [ContractID], [Notes], [Exported], [ExportedBy], [ExportedOn], [CreatedBy], [CreatedOn], [UpdatedBy], [UpdatedOn], [Version], [PaymentReceived], [PaymentReceivedBy], [PaymentReceivedOn] FROM [SalesInvoice] WHERE [SalesInvoiceID] = @SalesInvoiceID"
+			If strOrderBy.Trim.Length > 0 Then
+				strSQL &= " ORDER BY " & strOrderBy
+			End If
 
 			'Use a database connection
 			Using sqlConnection As New SqlConnection(g_strConnectionStringBrivoRix)
