@@ -95,9 +95,12 @@ Partial Friend NotInheritable Class clsDbSMSupplier
             ' Nothing is committed or rolled back here.
             Using scCommand As New SqlClient.SqlCommand(strSql, scConnection, stTransaction)
                 scCommand.Parameters.Add("@SupplierID", SqlDbType.Int).Value = intSupplierID
-                ' Unlike the other strings, strName is not mapped to DBNull. Passing Nothing
-                ' leaves @Name unsupplied and the update fails.
-                scCommand.Parameters.Add("@Name", SqlDbType.NVarChar).Value = strName
+                ' Like the other strings, strName is mapped to DBNull when it is Nothing.
+                If strName Is Nothing Then
+                    scCommand.Parameters.Add("@Name", SqlDbType.NVarChar).Value = DBNull.Value
+                Else
+                    scCommand.Parameters.Add("@Name", SqlDbType.NVarChar).Value = strName
+                End If
                 ' A parameter whose Value is Nothing is not sent at all, and the server rejects
                 ' the statement for a missing parameter. Each nullable argument is therefore
                 ' mapped to DBNull.Value explicitly.
