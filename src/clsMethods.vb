@@ -26,14 +26,14 @@ Public Class clsMethods
     End Function
 
     Public Shared Sub CheckDir(strDir As String)
-        ' Any failure to create the folder is ignored, so callers cannot rely on it existing
-        ' afterward.
+        ' Any failure to create the folder is passed on to the caller, so the folder exists
+        ' afterward when no exception is raised.
         Try
             If Not System.IO.Directory.Exists(strDir) Then
                 System.IO.Directory.CreateDirectory(strDir)
             End If
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
