@@ -59,7 +59,12 @@ Public Class clsReckonAccountOAuthLogin
         oForm.ShowDialog()
         ' This runs whether the handler or the user closed the form. If the user closed it
         ' first, the query holds no code.
-        GetAuthorizationCode = ExtractSubstring(oWebBrowser.Url.Query.ToString, "?code=")
+        If oWebBrowser.Url IsNot Nothing AndAlso oWebBrowser.Url.Query.StartsWith("?code=") Then
+            GetAuthorizationCode = ExtractSubstring(oWebBrowser.Url.Query.ToString, "?code=")
+        Else
+            GetAuthorizationCode = ""
+        End If
+        oForm.Dispose()
 
     End Function
 
@@ -115,6 +120,7 @@ Public Class clsReckonAccountOAuthLogin
         Catch ex As WebException
             ' An error status still carries a body, such as the server's error text, and it
             ' becomes the exception message.
+            If ex.Response Is Nothing Then Throw
             Using oStream As Stream = ex.Response.GetResponseStream
                 Using oStreamReader As New StreamReader(oStream)
                     strResponse = oStreamReader.ReadToEnd
@@ -180,6 +186,7 @@ Public Class clsReckonAccountOAuthLogin
             oQBTokens = JsonConvert.DeserializeObject(Of QBTokens)(strResponse)
 
         Catch ex As WebException
+            If ex.Response Is Nothing Then Throw
             Using oStream As Stream = ex.Response.GetResponseStream
                 Using oStreamReader As New StreamReader(oStream)
                     strResponse = oStreamReader.ReadToEnd
@@ -201,12 +208,13 @@ Public Class clsReckonAccountOAuthLogin
 
 
     ''' <summary>
-    ''' Fires on every title change. It checks the page text, not the URL, for "code=".
+    ''' Fires on every title change. It checks the page text and the URL query for "code=".
     ''' </summary>
     Private Sub webB_DocumentTitleChanged(ByVal sender As Object, ByVal e As EventArgs)
         Dim webbrowser As WebBrowser = TryCast(sender, WebBrowser)
         Dim myForm As Form = TryCast(webbrowser.Parent, Form)
-        If webbrowser.DocumentText.Contains("code=") Then
+        If webbrowser.DocumentText.Contains("code=") OrElse _
+                (webbrowser.Url IsNot Nothing AndAlso webbrowser.Url.Query.StartsWith("?code=")) Then
             myForm.Close()
         End If
     End Sub
