@@ -73,15 +73,15 @@ Public Class clsSage50Payroll
         Try
             m_oPayrollSDO.GetEmployee(oEmployee)
             nCounter = 0
-            ' Records are visited by index from 0 until the counter reaches Count. The body
-            ' runs once before Count is checked.
-            Do
+            ' Records are visited by index from 0 until the counter reaches Count. Count is
+            ' checked before each pass.
+            Do While nCounter < oEmployee.Count
                 oEmployee.MoveTo(nCounter)
                 If oEmployee.Forename.Trim.ToUpper = strFirstName.Trim.ToUpper And oEmployee.Surname.Trim.ToUpper = strLastName.Trim.ToUpper Then
                     Return oEmployee
                 End If
                 nCounter = nCounter + 1
-            Loop Until nCounter = oEmployee.Count
+            Loop
         Catch ex As Exception
             Throw New Exception("Payroll GetEmployeeByName() Failed: " & m_oLastError.Value & " " & m_oLastError.Text)
         End Try
@@ -101,13 +101,13 @@ Public Class clsSage50Payroll
 
         m_oPayrollSDO.GetPayment(oPayment)
         nCounter = 0
-        Do
+        Do While nCounter < oPayment.Count
             oPayment.MoveTo(nCounter)
             If oPayment.Description.Trim.ToUpper = strPaymentName.Trim.ToUpper Then
                 Return oPayment
             End If
             nCounter = nCounter + 1
-        Loop Until nCounter = oPayment.Count
+        Loop
 
         Return Nothing
 
