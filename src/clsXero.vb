@@ -102,8 +102,8 @@ Public Class clsXero
         Try
             ' Only journals dated strictly after the start date match, so a journal dated exactly
             ' on dtStartDate is excluded.
-            Dim listManualJournals As List(Of ManualJournal) = m_xeroAPI.ManualJournals.Where(String.Format("Date > DateTime({0},{1},{2})",
-                                dtStartDate.Year, dtStartDate.Month, dtStartDate.Day)).Find.ToList
+            Dim listManualJournals As List(Of ManualJournal) = m_xeroAPI.ManualJournals.Where(String.Format("Date > DateTime({0},{1},{2}) && Date <= DateTime({3},{4},{5})",
+                                dtStartDate.Year, dtStartDate.Month, dtStartDate.Day, dtEndDate.Year, dtEndDate.Month, dtEndDate.Day)).Find.ToList
             Return listManualJournals
         Catch ex1 As ValidationException
             Throw ex1
