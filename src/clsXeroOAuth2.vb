@@ -83,7 +83,7 @@ Public Class clsXeroOAuth2
                         myf.Close()
                     End If
                 End Sub,
-                m_acConfig.CallbackUri.ToString())
+                m_acConfig.CallbackUri.ToString()) With {.ExpectedState = m_acConfig.State}
             myf.Size = New System.Drawing.Size(800, 600)
             myf.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
             myf.ShowDialog(wwParent)
@@ -100,6 +100,7 @@ Public Class clsXeroOAuth2
 
         Private m_aCompleteAction As Action(Of String)
         Private m_strRedirectUrl As String
+        Friend ExpectedState As String
 
         Sub New(
             aCompleteAction As Action(Of String),
@@ -160,13 +161,14 @@ Public Class clsXeroOAuth2
             If loadErrorArgs.FailedUrl.StartsWith(m_strRedirectUrl) Then
                 If m_aCompleteAction IsNot Nothing Then
                     Dim strAuthCode As String = Nothing
+                    Dim strState As String = Nothing
                     Dim aUri As New Uri(loadErrorArgs.FailedUrl)
                     Dim astrParams() As String
                     Dim astrPair() As String
 
                     ' Without a query nothing is reported. With one, the action always fires and
-                    ' passes Nothing if there is no code key. Key matching ignores case, and the
-                    ' last code wins.
+                    ' passes Nothing if there is no code key or the state differs from the one
+                    ' generated. Key matching ignores case, and the last code wins.
                     If aUri.Query.Length > 0 Then
                         astrParams = aUri.Query.Substring(1).Split("&"c)
                         For Each strParam In astrParams
@@ -176,10 +178,16 @@ Public Class clsXeroOAuth2
                                 Select Case astrPair(0).ToLower
                                     Case "code"
                                         strAuthCode = Uri.UnescapeDataString(astrPair(1))
+                                    Case "state"
+                                        strState = Uri.UnescapeDataString(astrPair(1))
                                     Case Else
                                 End Select
                             End If
                         Next
+
+                        If Not String.Equals(strState, ExpectedState, StringComparison.Ordinal) Then
+                            strAuthCode = Nothing
+                        End If
 
                         m_aCompleteAction.Invoke(strAuthCode)
                         m_aCompleteAction = Nothing
