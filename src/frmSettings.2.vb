@@ -172,7 +172,7 @@ Partial Public Class frmSettings
         ' Today's date only carries the stored time so the picker can hold it. The string is
         ' parsed with the current culture and must match the "hh:mm tt" format written by
         ' SaveBrivoRixSettings.
-        dtpBrivoRixScheduleAt.Value = DateTime.Parse(Date.Now.ToString("dd/MM/yyyy ") & g_AppSettings.BrivoRixSyncScheduleTime)
+        dtpBrivoRixScheduleAt.Value = Date.Today.Add(DateTime.Parse(g_AppSettings.BrivoRixSyncScheduleTime).TimeOfDay)
         SetStrMISControlStatus()
 
         lblBrivoRixSyncDataStatus.Text = ""
@@ -385,6 +385,7 @@ Partial Public Class frmSettings
                 End If
             Else
                 MessageBox.Show("Tested Failed! Please click Help button and follow the instruction.", "Information")
+                Exit Sub
             End If
 
             MessageBox.Show("Tested Successfully!", "Information")
@@ -489,6 +490,7 @@ Partial Public Class frmSettings
                     End If
                 Else
                     MessageBox.Show("Tested Failed! Please click Help button and follow the instruction.", "Information")
+                    Exit Sub
                 End If
 
                 MessageBox.Show("Tested Successfully!", "Information")
@@ -621,10 +623,10 @@ Partial Public Class frmSettings
             LastError = New PAYSDOLib.LastError
 
             strTemp = payrollEngine.SelectCompany(strCompanyFileFolder)
-            payrollEngine.ConnectToDatabase(strTemp, strUsername, strPass) ' does a connection
-
             ' An empty path leaves both payroll labels unchanged.
             If strTemp = "" Then Exit Sub
+
+            payrollEngine.ConnectToDatabase(strTemp, strUsername, strPass) ' does a connection
 
             payrollEngine.GetCompany(com)
 
