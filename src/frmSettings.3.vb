@@ -83,7 +83,7 @@ Partial Public Class frmSettings
 
             ' This overwrites the global connection string before the test runs, so it stays set
             ' to these values even if Open fails.
-            g_strConnectionStringBrivoRix = clsMethods.BuildConnectionString(rdbBrivoRixUseWindowsAuth.Checked, strServerName, strDatabase, 5, strUsername, strPassword)
+            g_strConnectionStringBrivoRix = clsMethods.BuildConnectionString(rdbBrivoRixUseWindowsAuth.Checked, strServerName, strDatabase, CInt(lngConnectionTimeout), strUsername, strPassword)
 
             Using objdbConnectionBrivoRix As New SqlConnection(g_strConnectionStringBrivoRix)
 
