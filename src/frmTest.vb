@@ -6,7 +6,7 @@ Public Class frmTest
 
         ' An empty result from SelectCompany is treated as no company chosen and skips the login.
         Dim objEngine As New SageDataObject240.SDOEngine()
-        Dim objWorkSpace As SageDataObject240.WorkSpace
+        Dim objWorkSpace As SageDataObject240.WorkSpace = objEngine.Workspaces.Add("Example")
         Dim res As String
 
         ' select company
@@ -28,17 +28,20 @@ Public Class frmTest
 
                 ' Every customer address is scanned, and a contact is shown for each one whose
                 ' customer reference is "ABS001".
-                Do While objEnumerator.MoveNext()
-                    objCustomerAddress = objEnumerator.Current
-                    If objCustomerAddress.Customer.Reference = "ABS001" Then
-                        MessageBox.Show(objCustomerAddress.Contact)
-                    End If
+                Try
+                    Do While objEnumerator.MoveNext()
+                        objCustomerAddress = objEnumerator.Current
+                        If objCustomerAddress.Customer.Reference = "ABS001" Then
+                            MessageBox.Show(objCustomerAddress.Contact)
+                        End If
 
-                Loop
+                    Loop
 
 
-                ' disconnect
-                objWorkSpace.Disconnect()
+                Finally
+                    ' disconnect
+                    objWorkSpace.Disconnect()
+                End Try
             End If
 
         End If
