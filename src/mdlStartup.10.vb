@@ -143,9 +143,9 @@ Partial Module mdlStartup
                     Dim lineItemAmount As Decimal = Decimal.Parse(Row("Value"))
 
                     If Not isInvoice Then
-                        ' On a credit note, every line amount is made positive, whatever the sign
-                        ' of that line.
-                        lineItemAmount = Math.Abs(lineItemAmount)
+                        ' On a credit note, every line amount has its sign reversed, so negative
+                        ' lines become positive credits and positive lines reduce the credit.
+                        lineItemAmount = -lineItemAmount
 
                     End If
 
@@ -159,10 +159,11 @@ Partial Module mdlStartup
 
                     ' Rebuilds the gross unit price from the discounted line value. For example,
                     ' Value 110, discount 10 and quantity 2 gives 110 / 0.9 / 2 = 61.11. A
-                    ' discount of 100 or a quantity of 0 divides by zero, and no finite unit
-                    ' amount results.
-                    Dim unitAmount As Decimal = lineItemAmount / ((100.0 - discount) / 100) / quantity
-                    objLineItem.UnitAmount = unitAmount
+                    ' discount of 100 or a quantity of 0 leaves the unit amount unset.
+                    If quantity <> 0 AndAlso discount <> 100 Then
+                        Dim unitAmount As Decimal = lineItemAmount / ((100.0 - discount) / 100) / quantity
+                        objLineItem.UnitAmount = unitAmount
+                    End If
 
                     If dt.Columns.Contains("Contract") Then
                         Dim strTrackingOption As String = Row("Contract") & ""
