@@ -60,7 +60,7 @@ Module mdlStartup
                 For Each row As DataRow In JournalDT.Rows
 
                     Dim JournalLine As New Xero.NetStandard.OAuth2.Model.Accounting.ManualJournalLine
-                    Dim itemDescription As String = row("Description")
+                    Dim itemDescription As String = row("Description") & ""
                     JournalLine.Description = itemDescription
 
                     Dim accountName As Object = row("AccountCode")
