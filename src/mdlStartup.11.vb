@@ -149,9 +149,11 @@ Partial Module mdlStartup
                     ' Value is treated as the line total after discount, so it is grossed back up
                     ' before dividing by quantity. For example, Value 90, discount 10 and quantity
                     ' 3 give 90 / 0.9 = 100, then 100 / 3 = 33.33 per unit. A discount of 100 or a
-                    ' quantity of 0 makes a divisor zero and throws.
-                    Dim lineQty As Decimal? = line.LineAmount / Decimal.Divide(Decimal.Subtract(100D, _dparmDiscountAmount), 100D)
-                    line.UnitAmount = lineQty / line.Quantity
+                    ' quantity of 0 leaves the unit amount unset.
+                    If line.Quantity <> 0 AndAlso _dparmDiscountAmount <> 100 Then
+                        Dim lineQty As Decimal? = line.LineAmount / Decimal.Divide(Decimal.Subtract(100D, _dparmDiscountAmount), 100D)
+                        line.UnitAmount = lineQty / line.Quantity
+                    End If
 
                     If dt.Columns.Contains("Contract") Then
                         Dim trackingContractName As String = drLineItem("Contract") & ""

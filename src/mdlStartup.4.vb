@@ -121,7 +121,9 @@ Partial Module mdlStartup
                         ' Rebuilds the undiscounted unit price from the discounted line total. For
                         ' example, LineAmount 90 with a 10 percent discount and quantity 4 gives
                         ' 90 / 0.9 / 4 = 25.
-                        line.UnitAmount = line.LineAmount / Decimal.Divide(100 - discount, 100) / line.Quantity
+                        If line.Quantity <> 0 AndAlso discount <> 100 Then
+                            line.UnitAmount = line.LineAmount / Decimal.Divide(100 - discount, 100) / line.Quantity
+                        End If
 
                         If (dt.Columns.Contains("Contract")) Then
                             Dim contract As String = drd("Contract") & ""
@@ -193,7 +195,7 @@ Partial Module mdlStartup
                 Next
                 Throw New Exception(msgV)
             Catch xae As XeroApiException
-                Throw New Exception(xae.InnerException.Message)
+                Throw New Exception(If(xae.InnerException IsNot Nothing, xae.InnerException.Message, xae.Message))
             Catch ex As Exception
                 Throw ex
             End Try
@@ -277,7 +279,9 @@ Partial Module mdlStartup
                         End If
                         ' Same derivation as the sales path: the discount percentage is undone,
                         ' then the result is divided by quantity.
-                        line.UnitAmount = line.LineAmount / Decimal.Divide(100 - discount, 100) / line.Quantity
+                        If line.Quantity <> 0 AndAlso discount <> 100 Then
+                            line.UnitAmount = line.LineAmount / Decimal.Divide(100 - discount, 100) / line.Quantity
+                        End If
 
                         If (dt.Columns.Contains("Contract")) Then
                             Dim contract As String = drd("Contract") & ""
@@ -336,7 +340,7 @@ Partial Module mdlStartup
                 Next
                 Throw New Exception(msgV)
             Catch xae As XeroApiException
-                Throw New Exception(xae.InnerException.Message)
+                Throw New Exception(If(xae.InnerException IsNot Nothing, xae.InnerException.Message, xae.Message))
             Catch ex As Exception
                 Throw ex
             End Try
