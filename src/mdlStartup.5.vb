@@ -135,13 +135,15 @@ Partial Module mdlStartup
                         Dim decDiscountValue As Decimal = Decimal.Zero
                         If myTable.Columns.Contains("DiscountValue") Then
                             decDiscountValue = Decimal.Parse(myRow("DiscountValue"))
+                            newLineItem.DiscountRate = decDiscountValue
                         End If
                         ' Unit price is grossed up by the discount percentage so that Xero's own
                         ' Quantity × UnitAmount less discount comes back to the line value. For
                         ' example, Value 90, DiscountValue 10 and Quantity 2 give 90 / 0.9 / 2 =
-                        ' 50. A zero quantity or a discount of 100 divides by zero and stops the
-                        ' whole document.
-                        newLineItem.UnitAmount = (newLineItem.LineAmount / ((100 - decDiscountValue) / 100)) / newLineItem.Quantity
+                        ' 50. A zero quantity or a discount of 100 leaves the unit price unset.
+                        If newLineItem.Quantity <> 0 AndAlso decDiscountValue <> 100 Then
+                            newLineItem.UnitAmount = (newLineItem.LineAmount / ((100 - decDiscountValue) / 100)) / newLineItem.Quantity
+                        End If
 
                         If myTable.Columns.Contains("Contract") Then
                             Dim strContract As String = (myRow("Contract") & "")
@@ -232,7 +234,7 @@ Partial Module mdlStartup
                 End Select
                 Throw New Exception(newMessage)
             Catch ex As XeroApiException
-                Throw New Exception(ex.InnerException.Message)
+                Throw New Exception(If(ex.InnerException IsNot Nothing, ex.InnerException.Message, ex.Message))
             Catch ex As Exception
                 Throw ex
             End Try
@@ -297,7 +299,7 @@ Partial Module mdlStartup
                     ' Get Pay Items from Xero
                     Dim XeroPayItems As PayItems = MyXero.GetPayItemsAll()
 
-                    Dim myGuid As Guid = XeroEmployee.PayrollCalendarID.Value
+                    Dim myGuid As Guid = XeroEmployee.PayrollCalendarID.GetValueOrDefault()
                     ' An employee without a pay calendar cannot be given a period, so the import
                     ' stops here.
                     If myGuid = Nothing Or myGuid = Guid.Empty Then
@@ -317,7 +319,8 @@ Partial Module mdlStartup
                     Dim datPeriodEnd As Date
 
                     ' Period end is inclusive. Weekly adds 6 days, fortnightly 13, four-weekly 27,
-                    ' and semi-monthly 14, which gives 15 days. Monthly runs from 1 Mar to 31 Mar.
+                    ' and semi-monthly 14, which gives 15 days, or runs to the month's last day when
+                    ' it starts on the 16th. Monthly runs from 1 Mar to 31 Mar.
                     ' Any other calendar type leaves the end at the default date.
                     Select Case myPayrollCalendar.CalendarType
                         Case CalendarType.FortNightly
@@ -331,7 +334,11 @@ Partial Module mdlStartup
                             datPeriodEnd = datPeriodStart.AddMonths(3)
                             datPeriodEnd = datPeriodEnd.AddDays(-1)
                         Case CalendarType.SemiMonthly
-                            datPeriodEnd = datPeriodStart.AddDays(14)
+                            If datPeriodStart.Day = 16 Then
+                                datPeriodEnd = New Date(datPeriodStart.Year, datPeriodStart.Month, Date.DaysInMonth(datPeriodStart.Year, datPeriodStart.Month))
+                            Else
+                                datPeriodEnd = datPeriodStart.AddDays(14)
+                            End If
                         Case CalendarType.Weekly
                             datPeriodEnd = datPeriodStart.AddDays(6)
                     End Select
@@ -379,9 +386,12 @@ Partial Module mdlStartup
                         Dim lstZeroArray As Xero.Api.Payroll.Common.Model.NumberOfUnits = New Xero.Api.Payroll.Common.Model.NumberOfUnits()
                         ' Day offset of this row inside the period. A start of 1 Jul and a
                         ' timesheet date of 3 Jul give index 2, the third slot. A date before the
-                        ' start or after the end matches no slot, so the line is sent as all
-                        ' zeros.
+                        ' start or after the end matches no slot, so the import stops with an
+                        ' error.
                         Dim intIndex As Int32 = (datTimesheetDate - datPeriodStart).TotalDays
+                        If intIndex < 0 Or intIndex > intPeriodMaxUnits Then
+                            Throw New Exception(strBuilder & "Timesheet date '" & datTimesheetDate.ToShortDateString() & "' is outside the pay period " & datPeriodStart.ToShortDateString() & " - " & datPeriodEnd.ToShortDateString() & " in Xero.")
+                        End If
                         ' Minutes are converted to hours, so 90 minutes becomes 1.5.
                         Dim decHours As Decimal = Decimal.Parse(myRow("Minutes") / 60)
 
@@ -425,7 +435,7 @@ Partial Module mdlStartup
                 Next
                 Throw New Exception(strMessage)
             Catch ex As XeroApiException
-                Throw New Exception(ex.InnerException.Message)
+                Throw New Exception(If(ex.InnerException IsNot Nothing, ex.InnerException.Message, ex.Message))
             Catch ex As Exception
 
                 Throw ex
@@ -468,9 +478,9 @@ Partial Module mdlStartup
                     For Each myRow As DataRow In myTable.Rows
 
                         Dim newLineItem As New Line()
-                        ' CStr fails on a null Description or AccountCode, so both must be filled
-                        ' on every row.
-                        Dim strDescription As String = CStr(myRow("Description"))
+                        ' An empty Description cell gives an empty description. CStr fails on a
+                        ' null AccountCode, so it must be filled on every row.
+                        Dim strDescription As String = myRow("Description") & ""
                         newLineItem.Description = strDescription
                         Dim propLineItemNarrationValue = myRow("AccountCode")
                         newLineItem.AccountCode = CStr(propLineItemNarrationValue)
@@ -546,7 +556,7 @@ Partial Module mdlStartup
                 Next
                 Throw New Exception(myMessage)
             Catch ex As XeroApiException
-                Throw New Exception(ex.InnerException.Message)
+                Throw New Exception(If(ex.InnerException IsNot Nothing, ex.InnerException.Message, ex.Message))
             Catch ex As Exception
 
                 Throw ex

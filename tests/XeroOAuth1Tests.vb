@@ -143,19 +143,23 @@ Public Class XeroOAuth1Tests
         Assert.Equal({"2024-03-04T00:00:00", "2024-03-10T00:00:00", "DRAFT"}, {CStr(objFirst("StartDate")), CStr(objFirst("EndDate")), CStr(objFirst("Status"))})
         Assert.Equal({0D, 1.5D, 0D, 0D, 0D, 0D, 0D}, objFirst("TimesheetLines")(0)("NumberOfUnits").Select(Function(u) CDec(u)).ToArray())
 
-        ' Second run in the same week: the stored timesheet keeps its id and gets only the new lines;
-        ' a date outside the period gives a line of zeros.
+        ' Second run in the same week: the stored timesheet keeps its id and gets only the new lines.
         Dim dicRow1 = GoodRow("16")
         dicRow1("TimesheetDate") = "10/03/2024"
         dicRow1("Minutes") = "120"
-        Dim dicRow2 = GoodRow("16")
-        dicRow2("TimesheetDate") = "11/03/2024"
-        Assert.Equal("", RunJob("16", dicRow1, dicRow2))
+        Assert.Equal("", RunJob("16", dicRow1))
         Dim objSecond = Stored("Timesheets").Single
         Assert.Equal(CStr(objFirst("TimesheetID")), CStr(objSecond("TimesheetID")))
-        Assert.Equal({"0,0,0,0,0,0,2", "0,0,0,0,0,0,0"},
+        Assert.Equal({"0,0,0,0,0,0,2"},
                      objSecond("TimesheetLines").Select(Function(l) String.Join(",", l("NumberOfUnits").Select(Function(u) CDec(u).ToString("0")))).ToArray())
         Assert.Equal("0b9d1e3c-0000-4000-8000-00000000000a", CStr(objSecond("TimesheetLines")(0)("EarningsRateID")))
+
+        ' A date outside the period stops the import instead of sending its hours as zeros.
+        Dim dicRow2 = GoodRow("16")
+        dicRow2("TimesheetDate") = "11/03/2024"
+        Assert.Equal("Timesheet ID 'T1' - Timesheet date '11/03/2024' is outside the pay period 4/03/2024 - 10/03/2024 in Xero.", RunJob("16", dicRow1, dicRow2))
+        Assert.Equal({"0,0,0,0,0,0,2"},
+                     Stored("Timesheets").Single()("TimesheetLines").Select(Function(l) String.Join(",", l("NumberOfUnits").Select(Function(u) CDec(u).ToString("0")))).ToArray())
     End Sub
 
     <Fact>
