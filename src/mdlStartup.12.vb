@@ -129,12 +129,16 @@ Partial Module mdlStartup
                     ' as 150. Any positive row inside a credit note goes out negative.
                     If Not isInvoice Then createdLineItem.LineAmount = -createdLineItem.LineAmount
                     Dim DiscountValue As Decimal = 0
-                    If tblInvoiceHeader.Columns.Contains("DiscountValue") Then DiscountValue = Decimal.Parse(rChild("DiscountValue"))
+                    If tblInvoiceHeader.Columns.Contains("DiscountValue") Then
+                        DiscountValue = Decimal.Parse(rChild("DiscountValue"))
+                        createdLineItem.DiscountRate = DiscountValue
+                    End If
                     ' Unit price is rebuilt from the discounted line amount: LineAmount 90,
                     ' DiscountValue 10 (percent), Quantity 2 gives 90 / 0.9 / 2 = 50. A Quantity
-                    ' of 0 or a DiscountValue of 100 makes a divisor zero, and the Decimal
-                    ' division throws, stopping the transfer.
-                    createdLineItem.UnitAmount = ((createdLineItem.LineAmount / ((100 - DiscountValue) / 100)) / createdLineItem.Quantity)
+                    ' of 0 or a DiscountValue of 100 leaves the unit price unset.
+                    If createdLineItem.Quantity <> 0 AndAlso DiscountValue <> 100 Then
+                        createdLineItem.UnitAmount = ((createdLineItem.LineAmount / ((100 - DiscountValue) / 100)) / createdLineItem.Quantity)
+                    End If
 
                     If tblInvoiceHeader.Columns.Contains("Contract") Then
 

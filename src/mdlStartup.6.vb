@@ -130,7 +130,9 @@ Partial Module mdlStartup
                         End If
 
                         'XERO  Excl of Tax if lineitem.discountrate is present.
-                        lineItem.UnitAmount = lineItem.LineAmount / ((100 - DiscountPercent) / 100) / lineItem.Quantity
+                        If lineItem.Quantity <> 0 AndAlso DiscountPercent <> 100 Then
+                            lineItem.UnitAmount = lineItem.LineAmount / ((100 - DiscountPercent) / 100) / lineItem.Quantity
+                        End If
 
                         If dtHead.Columns.Contains("Contract") Then
                             Dim Contract As String = row("Contract") & ""
@@ -204,8 +206,8 @@ Partial Module mdlStartup
             Catch exc1 As Xero.Api.Infrastructure.Exceptions.XeroApiException
                 Dim exc As Xero.Api.Infrastructure.Exceptions.XeroApiException
                 exc = exc1
-                ' The Xero API exception is replaced by its inner exception's message.
-                Throw New Exception(exc.InnerException.Message)
+                ' The Xero API exception is replaced by its inner exception's message, when it has one.
+                Throw New Exception(If(exc.InnerException IsNot Nothing, exc.InnerException.Message, exc.Message))
             Catch ex As Exception
                 Throw ex
             End Try
@@ -215,12 +217,12 @@ Partial Module mdlStartup
     End Function
 
     ''' <summary>
-    ''' Posts the first table to Xero as a submitted accounts-payable invoice addressed to the
+    ''' Posts the first table to Xero as a submitted accounts-payable credit note addressed to the
     ''' supplier. The return value is always empty, and errors are thrown.
     ''' </summary>
     Private Function SaveXeroPurchaseCredit(ds As DataSet) As String
         Dim msg As String = ""
-        Dim purhcaseCredit As New Xero.Api.Core.Model.Invoice
+        Dim purhcaseCredit As New Xero.Api.Core.Model.CreditNote
 
         If Not ds Is Nothing Then
             Try
@@ -286,9 +288,12 @@ Partial Module mdlStartup
                         Dim DiscountPercent As Decimal = 0
                         If dtHead.Columns.Contains("DiscountValue") Then
                             DiscountPercent = Decimal.Parse(CStr(row("DiscountValue")))
+                            lineItem.DiscountRate = Math.Abs(DiscountPercent)
                         End If
                         'XERO  Excl of Tax if lineitem.discountrate is present.
-                        lineItem.UnitAmount = lineItem.LineAmount / ((100 - DiscountPercent) / 100) / lineItem.Quantity
+                        If lineItem.Quantity <> 0 AndAlso DiscountPercent <> 100 Then
+                            lineItem.UnitAmount = lineItem.LineAmount / ((100 - DiscountPercent) / 100) / lineItem.Quantity
+                        End If
 
                         If dtHead.Columns.Contains("Contract") Then
                             Dim Contract As String = row("Contract") & ""
@@ -337,12 +342,12 @@ Partial Module mdlStartup
 
                     purhcaseCredit.LineItems = lineItems
 
-                    purhcaseCredit.Type = Xero.Api.Core.Model.Types.InvoiceType.AccountsPayable
+                    purhcaseCredit.Type = Xero.Api.Core.Model.Types.CreditNoteType.AccountsPayable
                     ' Line values are treated as tax-inclusive, so no tax is subtracted here.
                     purhcaseCredit.LineAmountTypes = Xero.Api.Core.Model.Types.LineAmountType.Inclusive
                     purhcaseCredit.Status = Xero.Api.Core.Model.Status.InvoiceStatus.Submitted
 
-                    x.ImportInvoice(purhcaseCredit)
+                    x.ImportCreditNote(purhcaseCredit)
                     rowHead = Nothing
                 End If
 
@@ -358,7 +363,7 @@ Partial Module mdlStartup
             Catch exc1 As Xero.Api.Infrastructure.Exceptions.XeroApiException
                 Dim exc As Xero.Api.Infrastructure.Exceptions.XeroApiException
                 exc = exc1
-                Throw New Exception(exc.InnerException.Message)
+                Throw New Exception(If(exc.InnerException IsNot Nothing, exc.InnerException.Message, exc.Message))
             Catch ex As Exception
                 Throw ex
             End Try
