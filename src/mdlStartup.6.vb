@@ -409,7 +409,7 @@ Partial Module mdlStartup
 
                     Dim xCustomer As XmlDocument
 
-                    If dt.Columns.Contains("Contract") Then
+                    If dt.Columns.Contains("Contract") AndAlso rowHead("Contract").ToString.Trim.Length > 0 Then
                         Dim customerProject As String = rowHead("Contract").ToString
                         ' A job is looked up by its full "Customer:Contract" name, so the
                         ' contract must exist as a job under that customer. The invoice itself

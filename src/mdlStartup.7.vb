@@ -412,12 +412,13 @@ Partial Module mdlStartup
 
                     If objTable.Columns.Contains("Customer") Then
                         Dim strJob As String = objDataRow("Customer").ToString
-                        ' Without a Contract column, the customer name alone is used. A present
-                        ' but empty Contract still appends the colon, so the name looked up ends
-                        ' in ":".
+                        ' Without a Contract column, or with an empty one, the customer name
+                        ' alone is used.
                         If objTable.Columns.Contains("Contract") Then
                             Dim strContract As String = CStr(objDataRow("Contract") & "")
-                            strJob += ":" + strContract
+                            If strContract.Trim.Length > 0 Then
+                                strJob += ":" + strContract
+                            End If
                         End If
 
                         objXmlDocument = objRA.GetCustomerByName(strJob)

@@ -74,6 +74,18 @@ Public Class ReckonTests
         If strType <> "26" Then Assert.Equal(If(strType = "22", "INV1", "PO7"), xRet.Element("RefNumber").Value)
     End Sub
 
+    ''' <summary>An empty Contract looks up the customer alone.</summary>
+    <Theory>
+    <InlineData("22", "InvoiceRet")>
+    <InlineData("26", "TimeTrackingRet")>
+    Public Sub Job_WithAnEmptyContract_PostsForTheCustomer(strType As String, strRet As String)
+        Dim objRun = RunDesktop(strType, JobRow(strType, "Contract", ""))
+        Assert.Equal("", objRun.Item1.StdErr)
+        Dim xRet As XElement = Stored(objRun.Item2).Single()
+        Assert.Equal(strRet, xRet.Name.LocalName)
+        Assert.Equal("Acme Corporation", xRet.XPathSelectElement("CustomerRef/FullName").Value)
+    End Sub
+
     ''' <summary>Status 500 (not found) on a lookup gives the job's own text, and nothing is posted.</summary>
     <Theory>
     <InlineData("22", "Customer", "Nobody", "Customer 'Nobody' does not exist in Reckon Accounts")>
