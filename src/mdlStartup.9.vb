@@ -201,6 +201,7 @@ Partial Module mdlStartup
                     ' The company payment list must be loaded before the loop, because each
                     ' element lookup navigates within it.
                     sage50Connection.GetCompany().GetPayment(payment)
+                    Dim hoursByElement As New Dictionary(Of String, Double)
 
                     For Each timesheetDetail As DataRow In aBrivorixInvoiceTable.Rows
 
@@ -238,7 +239,9 @@ Partial Module mdlStartup
                         Dim hours As Decimal = Decimal.Parse(timesheetDetail("Minutes") / 60)
 
                         'Set payment hours
-                        CType(empPayments, PAYSDOLib.IEmployeePayment)(0) = Convert.ToDouble(hours)
+                        Dim elementKey As String = paymentElement.Trim.ToUpper
+                        If hoursByElement.ContainsKey(elementKey) Then hoursByElement(elementKey) += Convert.ToDouble(hours) Else hoursByElement(elementKey) = Convert.ToDouble(hours)
+                        CType(empPayments, PAYSDOLib.IEmployeePayment)(0) = hoursByElement(elementKey)
 
                     Next
                     ' The employee is saved once, after every row's hours have been written.

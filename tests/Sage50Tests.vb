@@ -126,9 +126,10 @@ Public Class Sage50Tests
     Public Sub PayrollTimesheet_Job36_StoresHoursOnEachRowsPaymentElement()
         Dim strCompany = SeedCompany()
         WriteSageSettings(strCompany)
-        Dim objResult = RunJob(36, TimesheetRow("PayrollCategory", " basic hours ", "Minutes", "120"), TimesheetRow())
+        ' Rows of one element add up: 90 + 30 minutes of overtime give 2 hours.
+        Dim objResult = RunJob(36, TimesheetRow("PayrollCategory", " basic hours ", "Minutes", "120"), TimesheetRow(), TimesheetRow("Minutes", "30"))
         Assert.Equal("", objResult.StdErr)
-        Assert.Equal({2.0, 1.5}, Units(strCompany))
+        Assert.Equal({2.0, 2.0}, Units(strCompany))
     End Sub
 
     <Theory>
