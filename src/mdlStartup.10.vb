@@ -51,11 +51,11 @@ Partial Module mdlStartup
             ' An empty table submits nothing and still returns normally.
             If dt.Rows.Count > 0 Then
 
-                Dim dtInvoiceTotalValue As Decimal = 0.0
+                Dim decInvoiceTotalValue As Decimal = 0.0
                 For Each Row As DataRow In dt.Rows
                     ' Every row's Value is summed first because the sign of the total decides the
                     ' document type. A non-numeric Value throws here, before any lookup.
-                    dtInvoiceTotalValue = dtInvoiceTotalValue + Decimal.Parse(Row("Value"))
+                    decInvoiceTotalValue = decInvoiceTotalValue + Decimal.Parse(Row("Value"))
                 Next Row
 
                 Dim dRow As DataRow
@@ -70,7 +70,7 @@ Partial Module mdlStartup
                 ' Invoice or CreditNote.
                 Dim objInvoice As Object
                 ' A total of exactly zero produces an invoice, not a credit note.
-                If dtInvoiceTotalValue >= 0 Then
+                If decInvoiceTotalValue >= 0 Then
                     objInvoice = New Invoice
                     isInvoice = True
                     objInvoice.InvoiceNumber = strInvoiceName
@@ -273,9 +273,7 @@ Partial Module mdlStartup
         Catch ex As Xero.NetStandard.OAuth2.Client.ApiException
             ' Xero API errors are rethrown as a plain Exception that carries only the message
             ' text.
-            Dim strMsg As String = ex.Message
-
-            Throw New Exception(strMsg)
+            Throw New Exception(ex.Message)
         Catch ex As Exception
             Throw ex
 

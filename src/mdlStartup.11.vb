@@ -140,19 +140,19 @@ Partial Module mdlStartup
 
                     ' Nothing sets this to 0, so without a DiscountValue column the divisor below
                     ' is 1 and UnitAmount is Value / Quantity.
-                    Dim _dparmDiscountAmount As Decimal = Nothing
+                    Dim _dparmDiscountRate As Decimal = Nothing
                     If dt.Columns.Contains("DiscountValue") Then
-                        _dparmDiscountAmount = Decimal.Parse(drLineItem("DiscountValue"))
-                        line.DiscountRate = _dparmDiscountAmount
+                        _dparmDiscountRate = Decimal.Parse(drLineItem("DiscountValue"))
+                        line.DiscountRate = _dparmDiscountRate
                     End If
 
                     ' Value is treated as the line total after discount, so it is grossed back up
                     ' before dividing by quantity. For example, Value 90, discount 10 and quantity
                     ' 3 give 90 / 0.9 = 100, then 100 / 3 = 33.33 per unit. A discount of 100 or a
                     ' quantity of 0 leaves the unit amount unset.
-                    If line.Quantity <> 0 AndAlso _dparmDiscountAmount <> 100 Then
-                        Dim lineQty As Decimal? = line.LineAmount / Decimal.Divide(Decimal.Subtract(100D, _dparmDiscountAmount), 100D)
-                        line.UnitAmount = lineQty / line.Quantity
+                    If line.Quantity <> 0 AndAlso _dparmDiscountRate <> 100 Then
+                        Dim lineGrossAmount As Decimal? = line.LineAmount / Decimal.Divide(Decimal.Subtract(100D, _dparmDiscountRate), 100D)
+                        line.UnitAmount = lineGrossAmount / line.Quantity
                     End If
 
                     If dt.Columns.Contains("Contract") Then
@@ -235,9 +235,7 @@ Partial Module mdlStartup
 
         Catch ex As ApiException
             ' Only the message of the ApiException is kept and passed up as a plain Exception.
-            Dim ex22 As ApiException = ex
-            Dim myError As String = CStr(ex22.Message)
-            Throw New System.Exception(myError)
+            Throw New System.Exception(ex.Message)
 
         Catch ex As Exception
             Throw ex

@@ -104,13 +104,13 @@ Partial Module mdlStartup
                     Dim itemCode As String = rChild("LineType")
                     ' Items, tracking options and tax rates are cached for this call only, so a
                     ' repeated code is looked up once.
-                    Dim oItemCode As Xero.NetStandard.OAuth2.Model.Accounting.Item = xItemCodes.Where(Function(c) c.Code = itemCode).FirstOrDefault()
-                    If oItemCode Is Nothing Then
-                        oItemCode = Await xeroAPI.GetItemsByCode(itemCode, 3)
-                        If oItemCode Is Nothing Then
+                    Dim oItem As Xero.NetStandard.OAuth2.Model.Accounting.Item = xItemCodes.Where(Function(c) c.Code = itemCode).FirstOrDefault()
+                    If oItem Is Nothing Then
+                        oItem = Await xeroAPI.GetItemsByCode(itemCode, 3)
+                        If oItem Is Nothing Then
                             Throw New Exception("Item Code '" & itemCode & "' does not exist in Xero.")
                         End If
-                        xItemCodes.Add(oItemCode)
+                        xItemCodes.Add(oItem)
                     End If
                     createdLineItem.ItemCode = itemCode
 
@@ -123,7 +123,7 @@ Partial Module mdlStartup
                         createdLineItem.Description = rChild("ItemName") & ""
                     End If
 
-                    createdLineItem.AccountCode = oItemCode.PurchaseDetails.AccountCode
+                    createdLineItem.AccountCode = oItem.PurchaseDetails.AccountCode
                     createdLineItem.LineAmount = Decimal.Parse(rChild("Value"))
                     ' Credit note lines are sent with their sign flipped, so a -150 row goes out
                     ' as 150. Any positive row inside a credit note goes out negative.
@@ -168,15 +168,15 @@ Partial Module mdlStartup
                     ' value throws.
                     If tblInvoiceHeader.Columns.Contains("TaxCode") Then
                         Dim taxCodeLink As New MYOB.AccountRight.SDK.Contracts.Version2.GeneralLedger.TaxCodeLink
-                        Dim taxCodeUID As String = rChild("TaxCode") & ""
-                        taxCodeUID = taxCodeUID.Trim
+                        Dim taxCodeName As String = rChild("TaxCode") & ""
+                        taxCodeName = taxCodeName.Trim
 
-                        If taxCodeUID.Length > 0 Then
-                            Dim oTaxCode As Xero.NetStandard.OAuth2.Model.Accounting.TaxRate = xTaxRates.Where(Function(c) c.Name = taxCodeUID).FirstOrDefault()
+                        If taxCodeName.Length > 0 Then
+                            Dim oTaxCode As Xero.NetStandard.OAuth2.Model.Accounting.TaxRate = xTaxRates.Where(Function(c) c.Name = taxCodeName).FirstOrDefault()
                             If oTaxCode Is Nothing Then
-                                oTaxCode = Await xeroAPI.GetTaxRateByName(taxCodeUID, 3)
+                                oTaxCode = Await xeroAPI.GetTaxRateByName(taxCodeName, 3)
                                 If oTaxCode Is Nothing Then
-                                    Throw New Exception("Tax Code '" & taxCodeUID & "' does not exist in Xero.")
+                                    Throw New Exception("Tax Code '" & taxCodeName & "' does not exist in Xero.")
                                 End If
                                 xTaxRates.Add(oTaxCode)
                             End If
@@ -222,8 +222,7 @@ Partial Module mdlStartup
                 rMain = Nothing
             End If
         Catch apiEx As Xero.NetStandard.OAuth2.Client.ApiException
-            Dim sError As String = apiEx.Message
-            Throw New Exception(sError)
+            Throw New Exception(apiEx.Message)
         Catch e As Exception
             Throw e
         End Try

@@ -37,7 +37,7 @@ Partial Module mdlStartup
         If ds IsNot Nothing Then
             Try
                 Dim clsX As New clsXeroAPI2()
-                Dim connected As Boolean = Await clsX.ConnectToXero(False)
+                Await clsX.ConnectToXero(False)
 
                 Dim GetEmployeeList As New List(Of Xero.NetStandard.OAuth2.Model.PayrollAu.Employee)
                 Dim GetPayrollCalendarList As New List(Of Xero.NetStandard.OAuth2.Model.PayrollAu.PayrollCalendar)
@@ -62,15 +62,13 @@ Partial Module mdlStartup
                     ' absent, both parts stay blank.
                     Dim getEmployee As Xero.NetStandard.OAuth2.Model.PayrollAu.Employee = (From c In GetEmployeeList Where c.FirstName = fName And c.LastName = lName).FirstOrDefault
                     If getEmployee Is Nothing Then
-                        Dim getEmployeesTask As Threading.Tasks.Task(Of Xero.NetStandard.OAuth2.Model.PayrollAu.Employee) = clsX.GetPayrollEmployeeByName(fName, lName, 3)
-                        getEmployee = Await getEmployeesTask
+                        getEmployee = Await clsX.GetPayrollEmployeeByName(fName, lName, 3)
                         If getEmployee Is Nothing Then Throw New Exception(tsIDString & "There is no employee '" & empName & "' in Xero.")
                         GetEmployeeList.Add(getEmployee)
                     End If
                     tsXero.EmployeeID = getEmployee.EmployeeID
 
-                    Dim getPayItemsTask = clsX.GetPayItemsAll(3)
-                    Dim GetPayItems As Xero.NetStandard.OAuth2.Model.PayrollAu.PayItems = Await getPayItemsTask
+                    Dim GetPayItems As Xero.NetStandard.OAuth2.Model.PayrollAu.PayItems = Await clsX.GetPayItemsAll(3)
 
                     Dim empPayrollCalendarID As Guid = getEmployee.PayrollCalendarID
                     ' A Guid of Nothing equals Guid.Empty, so both tests reject an employee with
@@ -78,14 +76,12 @@ Partial Module mdlStartup
                     If empPayrollCalendarID = Nothing Or empPayrollCalendarID = Guid.Empty Then Throw New Exception(tsIDString & "There is no payroll carlendar assigned to employee '" & empName & "' in Xero.")
                     Dim getPayrollCalendar As Xero.NetStandard.OAuth2.Model.PayrollAu.PayrollCalendar = (From c In GetPayrollCalendarList Where c.PayrollCalendarID = empPayrollCalendarID).FirstOrDefault
                     If getPayrollCalendar Is Nothing Then
-                        Dim getPayrollCalendarTask = clsX.GetPayrollCalendarByID(empPayrollCalendarID, 3)
-                        getPayrollCalendar = Await getPayrollCalendarTask
+                        getPayrollCalendar = Await clsX.GetPayrollCalendarByID(empPayrollCalendarID, 3)
                         If getPayrollCalendar Is Nothing Then Throw New Exception(tsIDString & "There is no payroll carlendar id '" & empPayrollCalendarID.ToString & "' in Xero.")
                         GetPayrollCalendarList.Add(getPayrollCalendar)
                     End If
 
-                    Dim GetPayrunsTask As Threading.Tasks.Task(Of Xero.NetStandard.OAuth2.Model.PayrollAu.PayRuns) = clsX.GetPayRunByPayrollCalendarID(empPayrollCalendarID, 3)
-                    Dim GetPayruns As Xero.NetStandard.OAuth2.Model.PayrollAu.PayRuns = Await GetPayrunsTask
+                    Await clsX.GetPayRunByPayrollCalendarID(empPayrollCalendarID, 3)
 
                     ' End dates are inclusive. A weekly period starting on the 1st ends on the
                     ' 7th, and a monthly one starting 15 January ends 14 February. A calendar type
@@ -110,8 +106,7 @@ Partial Module mdlStartup
                             PayPeriodEndDate = PayPeriodStartDate.AddDays(6)
                     End Select
 
-                    Dim GetTimesheetTask As Threading.Tasks.Task(Of Xero.NetStandard.OAuth2.Model.PayrollAu.Timesheet) = clsX.GetTimesheetByDateRange(getEmployee.EmployeeID, PayPeriodStartDate, PayPeriodEndDate, 3)
-                    Dim GetTimesheet As Xero.NetStandard.OAuth2.Model.PayrollAu.Timesheet = Await GetTimesheetTask
+                    Dim GetTimesheet As Xero.NetStandard.OAuth2.Model.PayrollAu.Timesheet = Await clsX.GetTimesheetByDateRange(getEmployee.EmployeeID, PayPeriodStartDate, PayPeriodEndDate, 3)
 
                     ' When a timesheet already covers this period it is reused, and AddTimesheet =
                     ' True sends it through UpdateTimesheet instead of ImportTimesheet.
@@ -143,8 +138,7 @@ Partial Module mdlStartup
 
                             ' This lookup runs once per row. If there is no "Contract" category,
                             ' lines are sent without a tracking item.
-                            Dim getTrackingCatTask = clsX.GetTrackingCategoryByName("Contract", 3)
-                            Dim getTrackingCat As Xero.NetStandard.OAuth2.Model.Accounting.TrackingCategory = Await getTrackingCatTask
+                            Dim getTrackingCat As Xero.NetStandard.OAuth2.Model.Accounting.TrackingCategory = Await clsX.GetTrackingCategoryByName("Contract", 3)
 
                             'tracking item
                             Dim getTrackingItem As Xero.NetStandard.OAuth2.Model.Accounting.TrackingOption = Nothing
@@ -162,9 +156,7 @@ Partial Module mdlStartup
                                             If getTrackingItem Is Nothing Then
                                                 ' A contract with no matching option is created as a
                                                 ' new option under the category.
-                                                Dim getTrackingOptTask = clsX.ImportTrackingOption(getTrackingCat, trackingItemName, 3)
-
-                                                getTrackingItem = Await getTrackingOptTask
+                                                getTrackingItem = Await clsX.ImportTrackingOption(getTrackingCat, trackingItemName, 3)
                                             End If
                                             getTrackingItem.TrackingCategoryID = getTrackingCat.TrackingCategoryID
                                             GetTrackingOptionList.Add(getTrackingItem)
@@ -213,11 +205,9 @@ Partial Module mdlStartup
                     timesheet.Add(tsXero)
 
                     If AddTimesheet Then
-                        Dim updateTimesheetTask = clsX.UpdateTimesheet(tsXero.TimesheetID, timesheet, 3)
-                        Dim GetResults As Boolean = Await updateTimesheetTask
+                        Await clsX.UpdateTimesheet(tsXero.TimesheetID, timesheet, 3)
                     Else
-                        Dim importTimesheetTask = clsX.ImportTimesheet(timesheet, 3)
-                        Dim GetResults As Boolean = Await importTimesheetTask
+                        Await clsX.ImportTimesheet(timesheet, 3)
                     End If
                     ts = Nothing
                 End If
@@ -225,9 +215,7 @@ Partial Module mdlStartup
             Catch ex1 As ApiException
                 ' Only the API message is kept, so the caller sees a plain Exception with that
                 ' text.
-                Dim msgError As String = ex1.Message
-
-                Throw New Exception(msgError)
+                Throw New Exception(ex1.Message)
 
             Catch ex As Exception
 

@@ -38,8 +38,7 @@ Module mdlStartup
                 ' Narration, date and line amount type come from the first row only. These columns
                 ' are ignored on the other rows.
                 Dim JournalDR As DataRow = JournalDT.Rows(0)
-                Dim strNarration As String = JournalDR("Narration").ToString.Trim
-                ManualJournal.Narration = strNarration
+                ManualJournal.Narration = JournalDR("Narration").ToString.Trim
                 ManualJournal.Date = Date.Parse(JournalDR("Date"))
 
                 Dim strLineAmountTypes As String = JournalDR("LineAmountTypes") & ""
@@ -60,11 +59,10 @@ Module mdlStartup
                 For Each row As DataRow In JournalDT.Rows
 
                     Dim JournalLine As New Xero.NetStandard.OAuth2.Model.Accounting.ManualJournalLine
-                    Dim itemDescription As String = row("Description") & ""
-                    JournalLine.Description = itemDescription
+                    JournalLine.Description = row("Description") & ""
 
-                    Dim accountName As Object = row("AccountCode")
-                    JournalLine.AccountCode = accountName
+                    Dim accountCode As Object = row("AccountCode")
+                    JournalLine.AccountCode = accountCode
 
                     ' tracking
                     If JournalDT.Columns.Contains("Tracking") Then
@@ -141,23 +139,21 @@ Module mdlStartup
                 ' The journal is posted directly, not saved as a draft.
                 ManualJournal.Status = ManualJournal.StatusEnum.POSTED
 
-                Dim jobs = New List(Of Xero.NetStandard.OAuth2.Model.Accounting.ManualJournal)
-                jobs.Add(ManualJournal)
+                Dim journalList = New List(Of Xero.NetStandard.OAuth2.Model.Accounting.ManualJournal)
+                journalList.Add(ManualJournal)
 
-                Dim jobsList As Xero.NetStandard.OAuth2.Model.Accounting.ManualJournals = New Xero.NetStandard.OAuth2.Model.Accounting.ManualJournals()
-                jobsList._ManualJournals = jobs
+                Dim journalBatch As Xero.NetStandard.OAuth2.Model.Accounting.ManualJournals = New Xero.NetStandard.OAuth2.Model.Accounting.ManualJournals()
+                journalBatch._ManualJournals = journalList
                 ' This is the only write of the journal. It runs after every line has been built
                 ' and validated.
-                Await xero.ImportManualJournals(jobsList, 3)
+                Await xero.ImportManualJournals(journalBatch, 3)
 
                 JournalDR = Nothing
             End If
 
         Catch apiE As ApiException
             ' Only the API message is kept in the exception passed on to the caller.
-            Dim fault As ApiException = apiE
-            Dim strMsg As String = fault.Message
-            Throw New Exception(strMsg)
+            Throw New Exception(apiE.Message)
 
         Catch ex As Exception
             Throw ex
