@@ -230,7 +230,7 @@ Public Class clsXero
     End Function
 
     Function GetTrackingOptionByCategory(ByVal objTrackingCategory As Xero.Api.Core.Model.TrackingCategory, ByVal strOptionName As String) As Xero.Api.Core.Model.Option
-        Dim lngRetry As Integer = 0
+        Dim intRetry As Integer = 0
 TryAgain:
         Try
             ' This searches only the options already loaded on objTrackingCategory, ignoring case.
@@ -242,8 +242,8 @@ TryAgain:
         Catch ex2 As RateExceededException
             If ex2.RateLimitProblem = "Minute" Then
                 Threading.Thread.Sleep(50000)
-                lngRetry += 1
-                If lngRetry > 3 Then
+                intRetry += 1
+                If intRetry > 3 Then
                     Throw ex2
                 Else
                     GoTo TryAgain
@@ -261,7 +261,7 @@ TryAgain:
     End Function
 
     Function ImportTrackingOption(ByVal objTrackingCategory As Xero.Api.Core.Model.TrackingCategory, ByVal strOptionName As String) As Xero.Api.Core.Model.Option
-        Dim lngRetry As Integer = 0
+        Dim intRetry As Integer = 0
 TryAgain:
         Try
             Dim objOption As New Xero.Api.Core.Model.Option
@@ -278,8 +278,8 @@ TryAgain:
             ' with a 50 second wait after each failure.
             If ex2.RateLimitProblem = "Minute" Then
                 Threading.Thread.Sleep(50000)
-                lngRetry += 1
-                If lngRetry > 3 Then
+                intRetry += 1
+                If intRetry > 3 Then
                     Throw ex2
                 Else
                     GoTo TryAgain
@@ -323,7 +323,7 @@ TryAgain:
     ''' This always returns an empty string. A failed create shows up only as an exception.
     ''' </summary>
     Function ImportInvoice(ByVal objInvoice As Invoice) As String
-        Dim lngRetry As Integer = 0
+        Dim intRetry As Integer = 0
 TryAgain:
         Try
             m_xeroAPI.Invoices.Create(objInvoice)
@@ -336,8 +336,8 @@ TryAgain:
             ' before it fails.
             If ex2.RateLimitProblem = "Minute" Then
                 Threading.Thread.Sleep(50000)
-                lngRetry += 1
-                If lngRetry > 3 Then
+                intRetry += 1
+                If intRetry > 3 Then
                     Throw ex2
                 Else
                     GoTo TryAgain
@@ -359,7 +359,7 @@ TryAgain:
 
 
     Function ImportInvoices(ByVal listInvoices As List(Of Invoice)) As String
-        Dim lngRetry As Integer = 0
+        Dim intRetry As Integer = 0
 TryAgain:
         Try
             m_xeroAPI.Invoices.Create(listInvoices)
@@ -369,8 +369,8 @@ TryAgain:
             ' On a retry the whole list is sent again, not only the invoices that were refused.
             If ex2.RateLimitProblem = "Minute" Then
                 Threading.Thread.Sleep(50000)
-                lngRetry += 1
-                If lngRetry > 3 Then
+                intRetry += 1
+                If intRetry > 3 Then
                     Throw ex2
                 Else
                     GoTo TryAgain
@@ -461,8 +461,7 @@ TryAgain:
         Try
             ' A calendar that has no start date returns DateTime.MinValue instead of raising an
             ' error.
-            Dim lngStart As DateTime = m_xeroAPIPayroll.PayrollCalendars.Find(objPayrollCarlendarID).StartDate.GetValueOrDefault
-            Return lngStart
+            Return m_xeroAPIPayroll.PayrollCalendars.Find(objPayrollCarlendarID).StartDate.GetValueOrDefault
         Catch ex1 As ValidationException
             Throw ex1
         Catch ex2 As XeroApiException

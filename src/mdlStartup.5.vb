@@ -122,7 +122,7 @@ Partial Module mdlStartup
                         End If
                         ' The account code comes from the item's purchase details, not from the
                         ' data set.
-                        newLineItem.AccountCode = CType(MyItem.PurchaseDetails, Xero.Api.Core.Model.ItemDetails).AccountCode
+                        newLineItem.AccountCode = MyItem.PurchaseDetails.AccountCode
 
                         ' 20220223 Need to also calculate Unit Price because Xero subsequently recalculates Line Amount based on Quantity multiplied by Unit Price.
 
@@ -271,7 +271,7 @@ Partial Module mdlStartup
                     ' ID is used only to prefix error messages.
                     Dim ID = myRowHeader("ID").ToString()
 
-                    Dim strBuilder As String = "Timesheet ID '" & ID & "' - "
+                    Dim strErrPrefix As String = "Timesheet ID '" & ID & "' - "
 
                     Dim FirstName As String = ""
                     Dim LastName As String = ""
@@ -286,7 +286,7 @@ Partial Module mdlStartup
 
                     Dim XeroEmployee As Xero.Api.Payroll.Australia.Model.Employee = MyXero.GetPayrollEmployeeByName(FirstName, LastName)
                     If XeroEmployee Is Nothing Then
-                        Throw New Exception(strBuilder & "There is no employee '" & strEmployeeName & "' in Xero.")
+                        Throw New Exception(strErrPrefix & "There is no employee '" & strEmployeeName & "' in Xero.")
                     Else
                         MyTimesheet.EmployeeId = XeroEmployee.Id
                     End If
@@ -303,14 +303,14 @@ Partial Module mdlStartup
                     ' An employee without a pay calendar cannot be given a period, so the import
                     ' stops here.
                     If myGuid = Nothing Or myGuid = Guid.Empty Then
-                        Throw New Exception(strBuilder & "There is no payroll carlendar assigned to employee '" & strEmployeeName & "' in Xero.")
+                        Throw New Exception(strErrPrefix & "There is no payroll carlendar assigned to employee '" & strEmployeeName & "' in Xero.")
                     End If
 
                     'Modification made to use the Employees general Payroll Calendar to get the StartDate not a specific PayrollPeriod
 
                     Dim myPayrollCalendar As PayrollCalendar = MyXero.GetPayrollCalendarByID(myGuid)
                     If myPayrollCalendar Is Nothing Then
-                        Throw New Exception(strBuilder & "There is no payroll carlendar id '" & myGuid.ToString & "' in Xero.")
+                        Throw New Exception(strErrPrefix & "There is no payroll carlendar id '" & myGuid.ToString & "' in Xero.")
                     End If
 
                     ' The period always starts at the calendar's stored StartDate. It is not
@@ -364,14 +364,14 @@ Partial Module mdlStartup
                         ' The column check sits inside the loop, but it fails on the first row
                         ' when the column is missing.
                         If Not myTable.Columns.Contains("PayrollCategory") Then
-                            Throw New Exception(strBuilder & "There is no Payroll Category for this timesheet in BrivoRix.")
+                            Throw New Exception(strErrPrefix & "There is no Payroll Category for this timesheet in BrivoRix.")
                         Else
                             strPayrollCategory = myRow("PayrollCategory").ToString
                         End If
                         ' Fetch Xero EarningRate object
                         Dim XeroEarningRate As EarningsRate = MyXero.GetEarningsRatesByName(XeroPayItems, strPayrollCategory)
                         If XeroEarningRate Is Nothing Then
-                            Throw New Exception(strBuilder & "Employee " & strEmployeeName & " has no earning rate '" & strPayrollCategory & "' assigned in Xero.")
+                            Throw New Exception(strErrPrefix & "Employee " & strEmployeeName & " has no earning rate '" & strPayrollCategory & "' assigned in Xero.")
                         End If
 
                         MyLine.EarningsRateId = XeroEarningRate.Id
@@ -390,7 +390,7 @@ Partial Module mdlStartup
                         ' error.
                         Dim intIndex As Int32 = (datTimesheetDate - datPeriodStart).TotalDays
                         If intIndex < 0 Or intIndex > intPeriodMaxUnits Then
-                            Throw New Exception(strBuilder & "Timesheet date '" & datTimesheetDate.ToShortDateString() & "' is outside the pay period " & datPeriodStart.ToShortDateString() & " - " & datPeriodEnd.ToShortDateString() & " in Xero.")
+                            Throw New Exception(strErrPrefix & "Timesheet date '" & datTimesheetDate.ToShortDateString() & "' is outside the pay period " & datPeriodStart.ToShortDateString() & " - " & datPeriodEnd.ToShortDateString() & " in Xero.")
                         End If
                         ' Minutes are converted to hours, so 90 minutes becomes 1.5.
                         Dim decHours As Decimal = Decimal.Parse(myRow("Minutes") / 60)
@@ -470,8 +470,7 @@ Partial Module mdlStartup
 
                     Dim myRowHeader As DataRow = myTable.Rows(0)
                     ' Narration and date come from the first row only.
-                    Dim MJNarration As String = myRowHeader("Narration").ToString().Trim()
-                    MyManualJournal.Narration = MJNarration
+                    MyManualJournal.Narration = myRowHeader("Narration").ToString().Trim()
                     MyManualJournal.Date = Date.Parse(myRowHeader("Date"))
 
                     Dim lstLines As New List(Of Line)
@@ -480,10 +479,8 @@ Partial Module mdlStartup
                         Dim newLineItem As New Line()
                         ' An empty Description cell gives an empty description. CStr fails on a
                         ' null AccountCode, so it must be filled on every row.
-                        Dim strDescription As String = myRow("Description") & ""
-                        newLineItem.Description = strDescription
-                        Dim propLineItemNarrationValue = myRow("AccountCode")
-                        newLineItem.AccountCode = CStr(propLineItemNarrationValue)
+                        newLineItem.Description = myRow("Description") & ""
+                        newLineItem.AccountCode = CStr(myRow("AccountCode"))
 
                         If myTable.Columns.Contains("Tracking") Then
                             Dim strTrackingOptionCode As String = (myRow("Tracking") & "")

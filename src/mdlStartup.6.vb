@@ -102,7 +102,7 @@ Partial Module mdlStartup
                         Dim itemCode As String = CStr(row("LineType"))
                         Dim iItem As Xero.Api.Core.Model.Item = x.GetItemsByCode(itemCode)
                         If iItem Is Nothing Then
-                            Throw New Exception("Item Code '" & CStr(itemCode) & "' does not exist in Xero.")
+                            Throw New Exception("Item Code '" & itemCode & "' does not exist in Xero.")
                         End If
 
                         lineItem.ItemCode = itemCode
@@ -196,18 +196,14 @@ Partial Module mdlStartup
             Catch exc1 As Xero.Api.Infrastructure.Exceptions.ValidationException
                 ' A Xero validation failure is flattened into a single message, "message -
                 ' error1 - error2", so callers see every rejected field.
-                Dim exc As Xero.Api.Infrastructure.Exceptions.ValidationException
-                exc = exc1
-                Dim emessage As String = exc.Message
-                For Each ValidationError In exc.ValidationErrors
+                Dim emessage As String = exc1.Message
+                For Each ValidationError In exc1.ValidationErrors
                     emessage = emessage & " - " & ValidationError.Message
                 Next
                 Throw New Exception(emessage)
             Catch exc1 As Xero.Api.Infrastructure.Exceptions.XeroApiException
-                Dim exc As Xero.Api.Infrastructure.Exceptions.XeroApiException
-                exc = exc1
                 ' The Xero API exception is replaced by its inner exception's message, when it has one.
-                Throw New Exception(If(exc.InnerException IsNot Nothing, exc.InnerException.Message, exc.Message))
+                Throw New Exception(If(exc1.InnerException IsNot Nothing, exc1.InnerException.Message, exc1.Message))
             Catch ex As Exception
                 Throw ex
             End Try
@@ -222,7 +218,7 @@ Partial Module mdlStartup
     ''' </summary>
     Private Function SaveXeroPurchaseCredit(ds As DataSet) As String
         Dim msg As String = ""
-        Dim purhcaseCredit As New Xero.Api.Core.Model.CreditNote
+        Dim purchaseCredit As New Xero.Api.Core.Model.CreditNote
 
         If Not ds Is Nothing Then
             Try
@@ -241,22 +237,22 @@ Partial Module mdlStartup
                     ' Spaces are removed from the invoice name before it is used as the
                     ' number.
                     Dim invoiceName As String = rowHead("InvoiceName").ToString.Replace(" ", "")
-                    Dim customerName As String = rowHead("Supplier").ToString
+                    Dim supplierName As String = rowHead("Supplier").ToString
 
-                    purhcaseCredit.Number = invoiceName
+                    purchaseCredit.Number = invoiceName
 
-                    Dim contact As Xero.Api.Core.Model.Contact = x.GetContactByName(customerName)
+                    Dim contact As Xero.Api.Core.Model.Contact = x.GetContactByName(supplierName)
                     If contact Is Nothing Then
-                        Throw New Exception("Supplier '" & customerName & "' does not exist in Xero")
+                        Throw New Exception("Supplier '" & supplierName & "' does not exist in Xero")
                     End If
-                    purhcaseCredit.Contact = contact
+                    purchaseCredit.Contact = contact
 
-                    purhcaseCredit.Date = DateTime.Parse(CStr(rowHead("InvoiceDate")))
+                    purchaseCredit.Date = DateTime.Parse(CStr(rowHead("InvoiceDate")))
                     If dtHead.Columns.Contains("DueDate") Then
-                        purhcaseCredit.DueDate = DateTime.Parse(CStr(rowHead("DueDate")))
+                        purchaseCredit.DueDate = DateTime.Parse(CStr(rowHead("DueDate")))
                     End If
                     If dtHead.Columns.Contains("SupplierReference") Then
-                        purhcaseCredit.Reference = rowHead("SupplierReference").ToString
+                        purchaseCredit.Reference = rowHead("SupplierReference").ToString
                     End If
 
                     Dim lineItems As New System.Collections.Generic.List(Of Xero.Api.Core.Model.LineItem)
@@ -269,7 +265,7 @@ Partial Module mdlStartup
                         Dim itemCode As String = CStr(row("LineType"))
                         Dim iItem As Xero.Api.Core.Model.Item = x.GetItemsByCode(itemCode)
                         If iItem Is Nothing Then
-                            Throw New Exception("Item Code '" & CStr(itemCode) & "' does not exist in Xero.")
+                            Throw New Exception("Item Code '" & itemCode & "' does not exist in Xero.")
                         End If
 
                         lineItem.ItemCode = itemCode
@@ -338,32 +334,28 @@ Partial Module mdlStartup
                     Next
 
                     ' The currency is taken from the supplier's default currency in Xero.
-                    purhcaseCredit.CurrencyCode = contact.DefaultCurrency
+                    purchaseCredit.CurrencyCode = contact.DefaultCurrency
 
-                    purhcaseCredit.LineItems = lineItems
+                    purchaseCredit.LineItems = lineItems
 
-                    purhcaseCredit.Type = Xero.Api.Core.Model.Types.CreditNoteType.AccountsPayable
+                    purchaseCredit.Type = Xero.Api.Core.Model.Types.CreditNoteType.AccountsPayable
                     ' Line values are treated as tax-inclusive, so no tax is subtracted here.
-                    purhcaseCredit.LineAmountTypes = Xero.Api.Core.Model.Types.LineAmountType.Inclusive
-                    purhcaseCredit.Status = Xero.Api.Core.Model.Status.InvoiceStatus.Submitted
+                    purchaseCredit.LineAmountTypes = Xero.Api.Core.Model.Types.LineAmountType.Inclusive
+                    purchaseCredit.Status = Xero.Api.Core.Model.Status.InvoiceStatus.Submitted
 
-                    x.ImportCreditNote(purhcaseCredit)
+                    x.ImportCreditNote(purchaseCredit)
                     rowHead = Nothing
                 End If
 
             Catch exc1 As Xero.Api.Infrastructure.Exceptions.ValidationException
                 ' The validation errors are flattened into one message for the caller.
-                Dim exc As Xero.Api.Infrastructure.Exceptions.ValidationException
-                exc = exc1
-                Dim emessage As String = exc.Message
-                For Each ValidationError In exc.ValidationErrors
+                Dim emessage As String = exc1.Message
+                For Each ValidationError In exc1.ValidationErrors
                     emessage = emessage & " - " & ValidationError.Message
                 Next
                 Throw New Exception(emessage)
             Catch exc1 As Xero.Api.Infrastructure.Exceptions.XeroApiException
-                Dim exc As Xero.Api.Infrastructure.Exceptions.XeroApiException
-                exc = exc1
-                Throw New Exception(If(exc.InnerException IsNot Nothing, exc.InnerException.Message, exc.Message))
+                Throw New Exception(If(exc1.InnerException IsNot Nothing, exc1.InnerException.Message, exc1.Message))
             Catch ex As Exception
                 Throw ex
             End Try
@@ -471,7 +463,7 @@ Partial Module mdlStartup
 
                         Dim xItem As XmlDocument = x.GetItemByCode(itemCode)
                         If xItem Is Nothing Then
-                            Throw New Exception("Item Code '" & CStr(itemCode) & "' does not exist in Reckon Accounts.")
+                            Throw New Exception("Item Code '" & itemCode & "' does not exist in Reckon Accounts.")
                         End If
 
                         lineItem.ItemCode = itemCode
