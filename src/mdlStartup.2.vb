@@ -84,13 +84,13 @@ Partial Module mdlStartup
 
                   ' start of job which is set for each line
                   If dt.Columns.Contains("Contract") Then
-                     Dim Description As String = dr("Contract") & ""
-                     Description = Description.Trim
+                     Dim JobCode As String = dr("Contract") & ""
+                     JobCode = JobCode.Trim
                      ' A blank Contract leaves the line with no job. A non-blank one must match a
                      ' job or the order stops.
-                     If Description.Trim.Length > 0 Then
-                        Dim JobLst = GetJobList(Description)
-                        If JobLst.Items.Count = 0 Then Throw New Exception("Job Code (Contract) '" + Description & "' does not exist in Myob.")
+                     If JobCode.Trim.Length > 0 Then
+                        Dim JobLst = GetJobList(JobCode)
+                        If JobLst.Items.Count = 0 Then Throw New Exception("Job Code (Contract) '" + JobCode & "' does not exist in Myob.")
                         Dim ojobLine = JobLst.Items(0)
                         Dim oJobLineLink = New JobLink
                         oJobLineLink.UID = ojobLine.UID
@@ -211,12 +211,12 @@ Partial Module mdlStartup
 
                   ' start of job which is set for each line
                   If dt.Columns.Contains("Contract") Then
-                     Dim Description As String = dr("Contract") & ""
-                     Description = Description.Trim
+                     Dim JobCode As String = dr("Contract") & ""
+                     JobCode = JobCode.Trim
                      ' A blank Contract leaves the line with no job.
-                     If Description.Trim.Length > 0 Then
-                        Dim JobLst = GetJobList(Description)
-                        If JobLst.Items.Count = 0 Then Throw New Exception("Job Code (Contract) '" + Description & "' does not exist in Myob.")
+                     If JobCode.Trim.Length > 0 Then
+                        Dim JobLst = GetJobList(JobCode)
+                        If JobLst.Items.Count = 0 Then Throw New Exception("Job Code (Contract) '" + JobCode & "' does not exist in Myob.")
                         Dim ojobLine = JobLst.Items(0)
                         Dim oJobLineLink = New JobLink
                         oJobLineLink.UID = ojobLine.UID

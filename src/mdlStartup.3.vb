@@ -74,7 +74,7 @@ Partial Module mdlStartup
                         ' LineType holds the account number that the line is posted to.
                         Dim acc As String = dataRowp.Item("LineType")
 
-                        Dim pgAcc As PagedCollection(Of GeneralLedger.Account) = GetAccountist(acc)
+                        Dim pgAcc As PagedCollection(Of GeneralLedger.Account) = GetAccountList(acc)
                         If pgAcc.Items.Count = 0 Then
                             Throw New Exception("Account No '" & acc & "' does not exist in Myob.")
                         End If
@@ -183,15 +183,15 @@ Partial Module mdlStartup
                     Dim timesheetNo As String = dataR("ID").ToString()
                     Dim tsId As String = "Timesheet ID '" & timesheetNo & "' - "
 
-                    Dim maID As String = ""
+                    Dim maFirstName As String = ""
                     Dim maLastName As String = ""
                     ' If either name column is missing, the lookup runs with both names empty.
                     If dataT.Columns.Contains("FirstName") And dataT.Columns.Contains("LastName") Then
-                        maID = dataR("FirstName").ToString
+                        maFirstName = dataR("FirstName").ToString
                         maLastName = dataR("LastName").ToString
                     End If
-                    Dim fullName As String = maID & " " & maLastName
-                    Dim pgEmployee As PagedCollection(Of Contact.Employee) = GetEmployeeList(maID, maLastName)
+                    Dim fullName As String = maFirstName & " " & maLastName
+                    Dim pgEmployee As PagedCollection(Of Contact.Employee) = GetEmployeeList(maFirstName, maLastName)
                     If pgEmployee.Items.Count = 0 Then
                         Throw New Exception(tsId & "There is no employee '" & fullName & "' in Myob.")
                     End If
@@ -249,10 +249,10 @@ Partial Module mdlStartup
 
                         ' Customer is read without a column check, so the column must be present
                         ' on every timesheet table.
-                        Dim custCode As String = dataRowp("Customer").ToString()
-                        Dim pgCustomer As PagedCollection(Of Contact.Customer) = GetCustomerList(custCode)
+                        Dim custName As String = dataRowp("Customer").ToString()
+                        Dim pgCustomer As PagedCollection(Of Contact.Customer) = GetCustomerList(custName)
                         If pgCustomer.Items.Count = 0 Then
-                            Throw New Exception("Customer '" & custCode & "' does not exist in MyOb")
+                            Throw New Exception("Customer '" & custName & "' does not exist in MyOb")
                         End If
                         Dim maCustomer As Contact.Customer = pgCustomer.Items(0)
                         Dim maCustLink As New Contact.CustomerLink

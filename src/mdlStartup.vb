@@ -126,7 +126,7 @@ Partial Module mdlStartup
         Return g_maMyob.GetGeneralLedgerTaxCodes(strFilter)
     End Function
 
-    Private Function GetAccountist(ByVal strAccountCode As String) As PagedCollection(Of Account)
+    Private Function GetAccountList(ByVal strAccountCode As String) As PagedCollection(Of Account)
         Dim strAccountCode2 As String = strAccountCode.Replace("'", "''")
         strAccountCode2 = System.Web.HttpUtility.UrlEncode(strAccountCode2)
 
