@@ -18,7 +18,7 @@ Public Class clsMyobOAuthLogin
         Dim oForm As New Form
         Dim oWebBrowser As New WebBrowser
 
-        Dim strGetAuthCode As String = m_csOAuthServer & "?" &
+        Dim strAuthorizeUrl As String = m_csOAuthServer & "?" &
                 "client_id=" & config.ClientId & "&" &
                 "redirect_uri=" & HttpUtility.UrlEncode(config.RedirectUrl) & "&" &
                 "scope=" & m_csOAuthScope & "&" &
@@ -30,7 +30,7 @@ Public Class clsMyobOAuthLogin
         AddHandler oWebBrowser.Navigated, Sub(sender As Object, e As WebBrowserNavigatedEventArgs)
                                               If e.Url.Query.Contains("code=") Then oForm.Close()
                                           End Sub
-        oWebBrowser.Navigate(strGetAuthCode)
+        oWebBrowser.Navigate(strAuthorizeUrl)
 
         oForm.Size = New Size(800, 600)
         oForm.ShowDialog()

@@ -34,13 +34,13 @@ Public Class clsReckonAccountOAuthLogin
     ''' </summary>
     Public Function GetAuthorizationCode() As String
 
-        Dim strGetAuthCode As String
+        Dim strAuthorizeUrl As String
         Dim oForm As Form = Nothing
         Dim oWebBrowser As WebBrowser = Nothing
 
         ' Only redirect_uri is URL-encoded here. Both token requests send the same encoded
         ' value, and the server compares them.
-        strGetAuthCode = m_csOAuthServer & "/authorize" & "?" & _
+        strAuthorizeUrl = m_csOAuthServer & "/authorize" & "?" & _
                 "client_id=" & m_apiConfig.ClientID & "&" & _
                 "scope=" & m_csOAuthScope & "&" & _
                 "response_type=code" & "&" & _
@@ -53,14 +53,14 @@ Public Class clsReckonAccountOAuthLogin
         ' The handler closes the form, which is what makes ShowDialog return.
         AddHandler oWebBrowser.DocumentTitleChanged, AddressOf webB_DocumentTitleChanged
 
-        oWebBrowser.Navigate(strGetAuthCode)
+        oWebBrowser.Navigate(strAuthorizeUrl)
 
         oForm.Size = New Size(800, 600)
         oForm.ShowDialog()
         ' This runs whether the handler or the user closed the form. If the user closed it
         ' first, the query holds no code.
         If oWebBrowser.Url IsNot Nothing AndAlso oWebBrowser.Url.Query.StartsWith("?code=") Then
-            GetAuthorizationCode = ExtractSubstring(oWebBrowser.Url.Query.ToString, "?code=")
+            GetAuthorizationCode = ExtractSubstring(oWebBrowser.Url.Query, "?code=")
         Else
             GetAuthorizationCode = ""
         End If

@@ -102,20 +102,20 @@ Partial Module mdlStartup
                             objQBItem.Description = CStr(objItemDataRow("ItemName") & "")
                         End If
 
-                        Dim dblValue As Decimal = Decimal.Parse(CStr(objItemDataRow("Value")))
-                        Dim dblTaxValue As Decimal = 0
+                        Dim decValue As Decimal = Decimal.Parse(CStr(objItemDataRow("Value")))
+                        Dim decTaxValue As Decimal = 0
                         If objTable.Columns.Contains("TaxValue") Then
-                            dblTaxValue = Decimal.Parse(CStr(objItemDataRow("TaxValue")))
+                            decTaxValue = Decimal.Parse(CStr(objItemDataRow("TaxValue")))
                         End If
                         ' Example: Value 110.00 with TaxValue 10.00 gives Amount 100.00. Without a
                         ' TaxValue column, Amount equals Value.
-                        objQBItem.Amount = dblValue - dblTaxValue 'if TaxInclusive is true, then do not add the tax value.
+                        objQBItem.Amount = decValue - decTaxValue 'if TaxInclusive is true, then do not add the tax value.
 
                         ' A job is only attached when both columns exist and Contract is not
                         ' blank. A customer with an empty Contract leaves the line with no job.
                         If objTable.Columns.Contains("Customer") And objTable.Columns.Contains("Contract") Then
-                            Dim strCustomer As String = CStr(objItemDataRow("Customer") & "")
-                            Dim strJob As String = CStr(objItemDataRow("Contract") & "")
+                            Dim strCustomer As String = objItemDataRow("Customer") & ""
+                            Dim strJob As String = objItemDataRow("Contract") & ""
                             If strJob.Trim.Length > 0 Then
                                 ' Jobs are looked up by their full "Customer:Contract" name, for
                                 ' example "Smith:Stage 2".
@@ -131,7 +131,7 @@ Partial Module mdlStartup
                         ' Every purchase order line needs a tax code. A missing column or a blank
                         ' value throws before anything is posted.
                         If objTable.Columns.Contains("TaxCode") Then
-                            Dim strTaxCode As String = CStr(objItemDataRow("TaxCode") & "")
+                            Dim strTaxCode As String = objItemDataRow("TaxCode") & ""
                             strTaxCode = strTaxCode.Trim
                             If strTaxCode.Length > 0 Then
                                 objXmlDocument = objRA.GetTaxRateByName(strTaxCode)
@@ -169,7 +169,7 @@ Partial Module mdlStartup
                     If strResponseCode = "0" Then
                         'success
                     Else
-                        Throw New Exception(CStr(strStatusMsg))
+                        Throw New Exception(strStatusMsg)
                     End If
                     objDataRow = Nothing
                 End If
@@ -270,26 +270,26 @@ Partial Module mdlStartup
                         objQBItem.ItemCode = strItemCode
 
                         If objTable.Columns.Contains("ItemDescription") Then
-                            objQBItem.Description = CStr(objItemDataRow("ItemDescription") & "")
+                            objQBItem.Description = objItemDataRow("ItemDescription") & ""
                             If objQBItem.Description.Trim.Length = 0 Then
-                                objQBItem.Description = CStr(objItemDataRow("ItemName") & "")
+                                objQBItem.Description = objItemDataRow("ItemName") & ""
                             End If
                         Else
-                            objQBItem.Description = CStr(objItemDataRow("ItemName") & "")
+                            objQBItem.Description = objItemDataRow("ItemName") & ""
                         End If
 
-                        Dim dblValue As Decimal = Decimal.Parse(CStr(objItemDataRow("Value")))
-                        Dim dblTaxValue As Decimal = 0
+                        Dim decValue As Decimal = Decimal.Parse(CStr(objItemDataRow("Value")))
+                        Dim decTaxValue As Decimal = 0
                         If objTable.Columns.Contains("TaxValue") Then
-                            dblTaxValue = Decimal.Parse(CStr(objItemDataRow("TaxValue")))
+                            decTaxValue = Decimal.Parse(CStr(objItemDataRow("TaxValue")))
                         End If
                         ' Example: Value 110.00 with TaxValue 10.00 gives Amount 100.00. Without a
                         ' TaxValue column, Amount equals Value.
-                        objQBItem.Amount = dblValue - dblTaxValue 'if TaxInclusive is true, then do not add the tax value.
+                        objQBItem.Amount = decValue - decTaxValue 'if TaxInclusive is true, then do not add the tax value.
 
                         If objTable.Columns.Contains("Customer") And objTable.Columns.Contains("Contract") Then
-                            Dim strCustomer As String = CStr(objItemDataRow("Customer") & "")
-                            Dim strJob As String = CStr(objItemDataRow("Contract") & "")
+                            Dim strCustomer As String = objItemDataRow("Customer") & ""
+                            Dim strJob As String = objItemDataRow("Contract") & ""
                             If strJob.Trim.Length > 0 Then
                                 ' Jobs are looked up by their full "Customer:Contract" name. An
                                 ' empty Contract leaves the line with no job.
@@ -304,10 +304,10 @@ Partial Module mdlStartup
 
                         ' The test uses Value before tax is subtracted. Zero and negative lines
                         ' skip the tax code check entirely and carry no TaxCode.
-                        If dblValue > 0 Then
+                        If decValue > 0 Then
                             'Only provide a TaxCode when the amount is positive.
                             If objTable.Columns.Contains("TaxCode") Then
-                                Dim strTaxCode As String = CStr(objItemDataRow("TaxCode") & "")
+                                Dim strTaxCode As String = objItemDataRow("TaxCode") & ""
                                 strTaxCode = strTaxCode.Trim
                                 If strTaxCode.Length > 0 Then
                                     objXmlDocument = objRA.GetTaxRateByName(strTaxCode)
@@ -340,7 +340,7 @@ Partial Module mdlStartup
                     If strResponseCode = "0" Then
                         'success
                     Else
-                        Throw New Exception(CStr(strStatusMsg))
+                        Throw New Exception(strStatusMsg)
                     End If
                     objDataRow = Nothing
                 End If
@@ -415,7 +415,7 @@ Partial Module mdlStartup
                         ' Without a Contract column, or with an empty one, the customer name
                         ' alone is used.
                         If objTable.Columns.Contains("Contract") Then
-                            Dim strContract As String = CStr(objDataRow("Contract") & "")
+                            Dim strContract As String = objDataRow("Contract") & ""
                             If strContract.Trim.Length > 0 Then
                                 strJob += ":" + strContract
                             End If
@@ -425,7 +425,7 @@ Partial Module mdlStartup
                         If objXmlDocument Is Nothing Then
                             Throw New Exception("Customer '" & strJob & "' does not exist in Reckon Accounts")
                         End If
-                        qboTimesheet.CustomerName = CStr(strJob)
+                        qboTimesheet.CustomerName = strJob
                     End If
 
                     Dim qboLineItems As New List(Of QBTimesheetLineItem)
@@ -447,15 +447,14 @@ Partial Module mdlStartup
                         If objXmlDocument Is Nothing Then
                             Throw New Exception(strErrPrefix & "Employee " + strEmployee & " has no payroll item wage '" & strPayrollCategory & "' assigned in Reckon Accounts.")
                         End If
-                        objQBItem.PayrollItemName = CStr(strPayrollCategory)
+                        objQBItem.PayrollItemName = strPayrollCategory
 
                         objQBItem.Date = Date.Parse(CStr(objItemDataRow("TimesheetDate")))
 
                         ' CInt rounds a fractional value to the nearest whole number, with halves
                         ' going to the even neighbour; for example, 90.5 becomes 90. DBNull raises
                         ' a cast error.
-                        Dim intDuration As Integer = CInt(objItemDataRow("Minutes"))
-                        objQBItem.Duration = intDuration
+                        objQBItem.Duration = CInt(objItemDataRow("Minutes"))
 
                         ' Every line is posted as not billable, whatever the source data says.
                         objQBItem.Billable = QBTimesheetLineItem.BillableStatus.NotBillable
@@ -476,7 +475,7 @@ Partial Module mdlStartup
                     If strResponseCode <> "" AndAlso strResponseCode.Replace("0", "") = "" Then
                         'success
                     Else
-                        Throw New Exception(CStr(strStatusMsg))
+                        Throw New Exception(strStatusMsg)
                     End If
                     objDataRow = Nothing
                 End If
