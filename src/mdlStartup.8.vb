@@ -95,14 +95,14 @@ Partial Module mdlStartup
                     For Each dtRow As DataRow In dtInvc.Rows
 
                         Dim sage50Item As SageDataObject240.InvoiceItem = Sage50Invc.Items.Add
-                        Dim xeroItemCode As String = dtRow("LineType")
+                        Dim sItemCode As String = dtRow("LineType")
                         ' LineType holds the stock code. One unknown code stops the whole invoice
                         ' before anything is saved.
-                        Dim oItemWrapper As SageDataObject240.StockRecord = oSage50Accounts.GetItemByCode(xeroItemCode)
+                        Dim oItemWrapper As SageDataObject240.StockRecord = oSage50Accounts.GetItemByCode(sItemCode)
                         If oItemWrapper Is Nothing Then
-                            Throw New Exception("Item Code '" & xeroItemCode & "' does not exist in " & msAccountSystem)
+                            Throw New Exception("Item Code '" & sItemCode & "' does not exist in " & msAccountSystem)
                         Else
-                            sage50Item.Fields.Item("STOCK_CODE").Value = xeroItemCode
+                            sage50Item.Fields.Item("STOCK_CODE").Value = sItemCode
 
                             If dtInvc.Columns.Contains("ItemDescription") Then
                                 ' Appending "" turns a null cell into an empty string, so the
@@ -209,15 +209,15 @@ Partial Module mdlStartup
                     sage50Invc.Header("ORDER_NUMBER").Value = InvcNo
 
                     ' check if there is a supplier present in the Sage 50 Accounts company file that matches the name specified
-                    Dim sCustomerName As String = drInvoice("Supplier").ToString.Trim()
+                    Dim sSupplierName As String = drInvoice("Supplier").ToString.Trim()
                     ' The supplier is matched by the trimmed name, and that trimmed name is also
                     ' written to NAME.
-                    Dim supplierWrapper As SageDataObject240.SupplierAddress = oSage50Accounts.GetSupplierByName(sCustomerName)
+                    Dim supplierWrapper As SageDataObject240.SupplierAddress = oSage50Accounts.GetSupplierByName(sSupplierName)
                     If supplierWrapper Is Nothing Then
-                        Throw New Exception("Supplier '" & sCustomerName & "' does not exist in " & msAccountSystem)
+                        Throw New Exception("Supplier '" & sSupplierName & "' does not exist in " & msAccountSystem)
                     Else
                         sage50Invc.Header("ACCOUNT_REF").Value = supplierWrapper.Supplier.Reference
-                        sage50Invc.Header("NAME").Value = sCustomerName
+                        sage50Invc.Header("NAME").Value = sSupplierName
                     End If
                     ' set date
                     sage50Invc.Header("ORDER_DATE").Value = Date.Parse(drInvoice("InvoiceDate"))
@@ -250,12 +250,12 @@ Partial Module mdlStartup
 
                     For Each dtRow As DataRow In dtInvc.Rows
                         Dim sage50Item As SageDataObject240.PopItem = sage50Invc.Items.Add
-                        Dim xeroItemCode As String = dtRow("LineType")
-                        Dim oItemWrapper As SageDataObject240.StockRecord = oSage50Accounts.GetItemByCode(xeroItemCode)
+                        Dim sItemCode As String = dtRow("LineType")
+                        Dim oItemWrapper As SageDataObject240.StockRecord = oSage50Accounts.GetItemByCode(sItemCode)
                         If oItemWrapper Is Nothing Then
-                            Throw New Exception("Item Code '" & xeroItemCode & "' does not exist in " & msAccountSystem)
+                            Throw New Exception("Item Code '" & sItemCode & "' does not exist in " & msAccountSystem)
                         Else
-                            sage50Item.Fields.Item("STOCK_CODE").Value = xeroItemCode
+                            sage50Item.Fields.Item("STOCK_CODE").Value = sItemCode
                             If dtInvc.Columns.Contains("ItemDescription") Then
                                 Dim sDescription As String = dtRow("ItemDescription") & ""
                                 If sDescription.Trim().Length = 0 Then
@@ -269,7 +269,7 @@ Partial Module mdlStartup
 
                             sage50Item.Fields.Item("QTY_ORDER").Value = Decimal.Parse(dtRow("Quantity"))
 
-                            Dim dLineExcludeTaxAmt As Decimal = 0
+                            Dim dUnitAmt As Decimal = 0
                             Dim dLineNetAmt As Decimal = 0
                             Dim dLineInc As Decimal = Decimal.Parse(dtRow("Value"))
                             Dim dTaxAmt As Decimal = 0
@@ -279,8 +279,8 @@ Partial Module mdlStartup
                             End If
                             sage50Item.Fields.Item("TAX_FLAG").Value = 1
                             If dtInvc.Columns.Contains("UnitPrice") Then
-                                dLineExcludeTaxAmt = Decimal.Parse(dtRow("UnitPrice"))
-                                sage50Item.Fields.Item("UNIT_PRICE").Value = dLineExcludeTaxAmt
+                                dUnitAmt = Decimal.Parse(dtRow("UnitPrice"))
+                                sage50Item.Fields.Item("UNIT_PRICE").Value = dUnitAmt
                             End If
                             If dtInvc.Columns.Contains("DiscountValue") Then
                                 ' The same DiscountValue column that feeds DISCOUNT_AMOUNT on

@@ -166,7 +166,7 @@ Partial Module mdlStartup
             Dim anEmployee As PAYSDOLib.Employee
             Dim empPayments As PAYSDOLib.EmployeePayment
             Dim payment As PAYSDOLib.Payment
-            Dim aBrivorixInvoiceTable As DataTable
+            Dim aBrivorixTimesheetTable As DataTable
 
             Try
 
@@ -176,12 +176,12 @@ Partial Module mdlStartup
                 sage50Connection.OpenConnection()
 
                 payment = New PAYSDOLib.Payment
-                aBrivorixInvoiceTable = ds.Tables(0)
+                aBrivorixTimesheetTable = ds.Tables(0)
 
                 ' An empty table still opens and closes the connection but posts nothing.
-                If aBrivorixInvoiceTable.Rows.Count > 0 Then
+                If aBrivorixTimesheetTable.Rows.Count > 0 Then
 
-                    Dim aBrivorixDataRow As DataRow = aBrivorixInvoiceTable.Rows(0)
+                    Dim aBrivorixDataRow As DataRow = aBrivorixTimesheetTable.Rows(0)
                     Dim timesheetId As String = aBrivorixDataRow("ID").ToString
 
                     Dim errorPrefix As String = "Timesheet ID '" & timesheetId & "' - "
@@ -190,7 +190,7 @@ Partial Module mdlStartup
                     Dim firstName As String = ""
                     Dim lastName As String = ""
                     ' Names are read only when both columns exist.
-                    If aBrivorixInvoiceTable.Columns.Contains("FirstName") And aBrivorixInvoiceTable.Columns.Contains("LastName") Then
+                    If aBrivorixTimesheetTable.Columns.Contains("FirstName") And aBrivorixTimesheetTable.Columns.Contains("LastName") Then
                         firstName = aBrivorixDataRow("FirstName").ToString
                         lastName = aBrivorixDataRow("LastName").ToString
                     End If
@@ -203,12 +203,12 @@ Partial Module mdlStartup
                     sage50Connection.GetCompany().GetPayment(payment)
                     Dim hoursByElement As New Dictionary(Of String, Double)
 
-                    For Each timesheetDetail As DataRow In aBrivorixInvoiceTable.Rows
+                    For Each timesheetDetail As DataRow In aBrivorixTimesheetTable.Rows
 
                         'Find the right payment element for time
                         Dim paymentElement As String = ""
                         ' A missing column throws on the first row, before any hours are set.
-                        If Not aBrivorixInvoiceTable.Columns.Contains("PayrollCategory") Then Throw New Exception(errorPrefix & "There is no Payroll Category for this timesheet in BrivoRix.")
+                        If Not aBrivorixTimesheetTable.Columns.Contains("PayrollCategory") Then Throw New Exception(errorPrefix & "There is no Payroll Category for this timesheet in BrivoRix.")
                         paymentElement = timesheetDetail("PayrollCategory").ToString
 
                         ' The employee's payments are fetched again for every timesheet row.
