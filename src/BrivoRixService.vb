@@ -242,14 +242,14 @@ Public Class BrivoRixService
             Dim datLastSyncedTime As Date = Date.MinValue
             Date.TryParseExact(g_AppSettings.BrivoRixLastSyncedData, "dd/MM/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.CurrentCulture, System.Globalization.DateTimeStyles.None, datLastSyncedTime)
 
-            Dim strLastSyncSTime = g_AppSettings.BrivoRixSyncScheduleTime
+            Dim strSyncScheduleTime = g_AppSettings.BrivoRixSyncScheduleTime
 
             Dim diff As TimeSpan = datCurrentTime - datLastSyncedTime
 
             ' Runs only when the clock reads exactly the configured time in "hh:mm tt" form (e.g.
             ' "02:30 PM"), so the setting must use that format. The one-minute gap stops a second
             ' run from later ticks within the same minute.
-            If strCurrentTime = strLastSyncSTime And diff.TotalMinutes >= 1 Then
+            If strCurrentTime = strSyncScheduleTime And diff.TotalMinutes >= 1 Then
 
                 ' Each step has its own Try so that one failing step still lets the others run.
                 Try

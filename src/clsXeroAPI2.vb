@@ -210,8 +210,7 @@ TryAgain:
             ' Both branches rewrap the error as a plain Exception carrying only the message.
             ' Callers therefore cannot tell a rate limit or API status from other failures, and
             ' the "Error1"/"Error2" prefix is the only sign of which kind it was.
-            Dim strErr = ex.Message
-            Throw New Exception("ConnectToXero Error1: " & strErr)
+            Throw New Exception("ConnectToXero Error1: " & ex.Message)
         Catch ex As Exception
             Throw New Exception("ConnectToXero Error2: " & ex.Message)
         End Try
@@ -245,8 +244,7 @@ TryAgain:
             Return connections
 
         Catch ex As ApiException
-            Dim strErr = ex.Message
-            Throw New Exception("GetTenants Error1: " & strErr)
+            Throw New Exception("GetTenants Error1: " & ex.Message)
         Catch ex As Exception
             Throw New Exception("GetTenants Error2: " & ex.Message)
         End Try

@@ -48,8 +48,7 @@ Partial Public Class frmSettings
             End Select
 
         Catch ex As Exception
-            Dim objErr As Exception = ex
-            MessageBox.Show(objErr.Message, "Error")
+            MessageBox.Show(ex.Message, "Error")
         Finally
             lblPleaseWait.Visible = False
             Application.DoEvents()
@@ -74,8 +73,6 @@ Partial Public Class frmSettings
             Dim strUsername As String = txtBrivoRixUserName.Text.Trim
             Dim strPassword As String = txtBrivoRixPassword.Text.Trim
 
-            Dim lngConnectionTimeout As String = strServerConnectionTimeout
-
             ' The settings are saved before the connection is tried, so values that fail the test
             ' are still kept.
             SaveBrivoRixSettings()
@@ -83,7 +80,7 @@ Partial Public Class frmSettings
 
             ' This overwrites the global connection string before the test runs, so it stays set
             ' to these values even if Open fails.
-            g_strConnectionStringBrivoRix = clsMethods.BuildConnectionString(rdbBrivoRixUseWindowsAuth.Checked, strServerName, strDatabase, CInt(lngConnectionTimeout), strUsername, strPassword)
+            g_strConnectionStringBrivoRix = clsMethods.BuildConnectionString(rdbBrivoRixUseWindowsAuth.Checked, strServerName, strDatabase, CInt(strServerConnectionTimeout), strUsername, strPassword)
 
             Using objdbConnectionBrivoRix As New SqlConnection(g_strConnectionStringBrivoRix)
 
@@ -96,8 +93,6 @@ Partial Public Class frmSettings
             End Using
 
         Catch ex As Exception
-
-            Dim objErr As Exception = ex
 
             ' Any failure in saving, building or opening ends up here with the same generic
             ' message. The exception detail is not shown.

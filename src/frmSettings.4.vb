@@ -47,10 +47,10 @@ Partial Public Class frmSettings
             xeroConfig.ClientId = g_AppSettings.XeroOAuth20ClientID
             xeroConfig.ClientSecret = g_AppSettings.XeroOAuth20ClientSecret
             xeroConfig.CallbackUri = New Uri(g_AppSettings.XeroOAuth20RedirectURL)
-            Dim clsXeroAPI As New clsXeroAPI2(xeroConfig)
+            Dim myAPIXero As New clsXeroAPI2(xeroConfig)
 
-            Dim tenants As List(Of Tenant) = Await clsXeroAPI.GetTenants(False)
-            Dim listOrgs As List(Of Xero.NetStandard.OAuth2.Model.Accounting.Organisation) = Await clsXeroAPI.GetOrganisations(tenants, 3)
+            Dim tenants As List(Of Tenant) = Await myAPIXero.GetTenants(False)
+            Dim listOrgs As List(Of Xero.NetStandard.OAuth2.Model.Accounting.Organisation) = Await myAPIXero.GetOrganisations(tenants, 3)
 
             ' When no organisation list comes back, nothing is shown and no message appears.
             If listOrgs IsNot Nothing Then
