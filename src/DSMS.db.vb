@@ -1,5 +1,4 @@
 Imports System.Data.SqlClient
-Imports System.Text.RegularExpressions
 
 Partial Friend NotInheritable Class clsDbSMSalesInvoice
 	''' <summary>Returns the data set filled with rows from table "SalesInvoice" whose data matches the aspParams</summary>
@@ -107,7 +106,7 @@ Partial Friend NotInheritable Class clsDbSMSalesInvoice
 			' Only a plain column list such as "[InvoiceDate] DESC, [Name]" is appended after
 			' ORDER BY; anything else is rejected. The ArgumentException is caught by the
 			' handler below and reaches the caller wrapped in ApplicationException.
-			If strOrderBy IsNot Nothing AndAlso Not Regex.IsMatch(strOrderBy, "^\s*((\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?(\s*,\s*(\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?)*)?\s*$", RegexOptions.IgnoreCase) Then
+			If strOrderBy IsNot Nothing AndAlso Not IsColumnList(strOrderBy) Then
 				Throw New ArgumentException("Invalid sort expression: " & strOrderBy)
 			End If
 			' The sort is appended after the WHERE clause because SQL requires ORDER BY to
@@ -396,7 +395,7 @@ Partial Friend NotInheritable Class clsDbSMSalesInvoice
 		Try
 			' The sort text is checked before anything else, so a rejected expression never
 			' opens a connection.
-			If strOrderBy IsNot Nothing AndAlso Not Regex.IsMatch(strOrderBy, "^\s*((\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?(\s*,\s*(\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?)*)?\s*$", RegexOptions.IgnoreCase) Then
+			If strOrderBy IsNot Nothing AndAlso Not IsColumnList(strOrderBy) Then
 				Throw New ArgumentException("Invalid sort expression: " & strOrderBy)
 			End If
 			' Define the sql command to get all table rows.
@@ -514,7 +513,7 @@ Partial Friend NotInheritable Class clsDbSMSalesInvoice
 			End If
 			' The check runs after the WHERE clause is built but before the connection opens,
 			' so a rejected sort costs no server call.
-			If strOrderBy IsNot Nothing AndAlso Not Regex.IsMatch(strOrderBy, "^\s*((\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?(\s*,\s*(\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?)*)?\s*$", RegexOptions.IgnoreCase) Then
+			If strOrderBy IsNot Nothing AndAlso Not IsColumnList(strOrderBy) Then
 				Throw New ArgumentException("Invalid sort expression: " & strOrderBy)
 			End If
 			' The sort text follows the WHERE clause; a missing parameter list just leaves the
@@ -632,7 +631,7 @@ Partial Friend NotInheritable Class clsDbSMSalesInvoice
 			If lstrWhereClauses.Count > 0 Then
 				lstrSql = lstrSql & " WHERE " & Join(lstrWhereClauses.ToArray, " AND ")
 			End If
-			If strOrderBy IsNot Nothing AndAlso Not Regex.IsMatch(strOrderBy, "^\s*((\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?(\s*,\s*(\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?)*)?\s*$", RegexOptions.IgnoreCase) Then
+			If strOrderBy IsNot Nothing AndAlso Not IsColumnList(strOrderBy) Then
 				Throw New ArgumentException("Invalid sort expression: " & strOrderBy)
 			End If
 			If Not String.IsNullOrEmpty(strOrderBy) Then

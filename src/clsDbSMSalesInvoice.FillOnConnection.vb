@@ -741,7 +741,7 @@ Partial Friend NotInheritable Class clsDbSMSalesInvoice
         ' optionally followed by ASC or DESC, separated by commas. "[InvoiceDate] DESC, [Name]"
         ' passes, while any quote, semicolon, hyphen, parenthesis or further word is rejected.
         ' A Nothing argument skips the test.
-        If strOrderBy IsNot Nothing AndAlso Not Regex.IsMatch(strOrderBy, "^\s*((\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?(\s*,\s*(\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?)*)?\s*$", RegexOptions.IgnoreCase) Then
+        If strOrderBy IsNot Nothing AndAlso Not IsColumnList(strOrderBy) Then
             ' This is thrown inside the caller's Try, so the caller's general Catch wraps it in a
             ' second ApplicationException whose text repeats this message.
             Throw New ApplicationException("Invalid ORDER BY clause: " & strOrderBy)
@@ -750,5 +750,14 @@ Partial Friend NotInheritable Class clsDbSMSalesInvoice
         ' Nothing gives a valid ORDER BY that leaves the row order undefined.
         If String.IsNullOrEmpty(strOrderBy) Then Return "(SELECT NULL)"
         Return strOrderBy
+    End Function
+
+    ''' <summary>
+    ''' True when the sort text is a list of column names, plain or in square brackets and joined by
+    ''' dots, each optionally followed by ASC or DESC (in any case), separated by commas. An empty
+    ''' text is a list of none.
+    ''' </summary>
+    Private Shared Function IsColumnList(ByVal strOrderBy As String) As Boolean
+        Return Regex.IsMatch(strOrderBy, "^\s*((\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?(\s*,\s*(\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?)*)?\s*$", RegexOptions.IgnoreCase)
     End Function
 End Class

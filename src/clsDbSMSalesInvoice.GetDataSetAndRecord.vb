@@ -95,7 +95,7 @@ Partial Friend NotInheritable Class clsDbSMSalesInvoice
 		' the one in GetDataSet().
 		Try
 			'Reject order by expressions that are not a plain field list
-			If strOrderBy Is Nothing OrElse Not Regex.IsMatch(strOrderBy, "^\s*((\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?(\s*,\s*(\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?)*)?\s*$", RegexOptions.IgnoreCase) Then
+			If strOrderBy Is Nothing OrElse Not IsColumnList(strOrderBy) Then
 				' This is thrown inside the Try, so the caller receives it wrapped by the general
 				' catch below. The caller gets an ApplicationException whose inner exception
 				' carries this message.
@@ -292,7 +292,7 @@ Partial Friend NotInheritable Class clsDbSMSalesInvoice
 			End If
 
 			'Reject order by expressions that are not a plain field list
-			If strOrderBy Is Nothing OrElse Not Regex.IsMatch(strOrderBy, "^\s*((\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?(\s*,\s*(\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?)*)?\s*$", RegexOptions.IgnoreCase) Then
+			If strOrderBy Is Nothing OrElse Not IsColumnList(strOrderBy) Then
 				' As in GetDataSetSort(strOrderBy), Nothing is refused here, while an empty string
 				' leaves the rows unsorted.
 				Throw New ApplicationException("Invalid order by expression: " & strOrderBy)
@@ -495,7 +495,7 @@ Partial Friend NotInheritable Class clsDbSMSalesInvoice
 			End If
 
 			'Reject order by expressions that are not a plain field list
-			If strOrderBy Is Nothing OrElse Not Regex.IsMatch(strOrderBy, "^\s*((\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?(\s*,\s*(\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?)*)?\s*$", RegexOptions.IgnoreCase) Then
+			If strOrderBy Is Nothing OrElse Not IsColumnList(strOrderBy) Then
 				Throw New ApplicationException("Invalid order by expression: " & strOrderBy)
 			End If
 
@@ -636,7 +636,7 @@ Partial Friend NotInheritable Class clsDbSMSalesInvoice
 		' sort only affects the result if more than one row shares that ID.
 		Try
 			'Reject order by expressions that are not a plain field list
-			If strOrderBy Is Nothing OrElse Not Regex.IsMatch(strOrderBy, "^\s*((\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?(\s*,\s*(\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?)*)?\s*$", RegexOptions.IgnoreCase) Then
+			If strOrderBy Is Nothing OrElse Not IsColumnList(strOrderBy) Then
 				Throw New ApplicationException("Invalid order by expression: " & strOrderBy)
 			End If
 

@@ -465,7 +465,7 @@ Partial Friend NotInheritable Class clsDbSMSalesInvoice
 		' "[InvoiceDate] DESC, [Name]" passes, while anything with a semicolon, quote, parenthesis,
 		' hyphen or a further word is rejected, so function calls, expressions and other
 		' statements cannot be used as sort keys.
-		If Not Regex.IsMatch(strOrderBy, "^\s*((\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?(\s*,\s*(\[[\w\s]+\]|\w+)(\.(\[[\w\s]+\]|\w+))*(\s+(ASC|DESC))?)*)?\s*$", RegexOptions.IgnoreCase) Then
+		If Not IsColumnList(strOrderBy) Then
 			Throw New ApplicationException("Invalid ORDER BY clause: " & strOrderBy)
 		End If
 		Return strOrderBy
