@@ -2,6 +2,10 @@ Public Class QBInvoice
     Public Property Number As String = ""
     Public Property [Date] As Date
     ''' <summary>
+    ''' Sent only when set; otherwise Reckon Accounts works out the due date.
+    ''' </summary>
+    Public Property DueDate As Date?
+    ''' <summary>
     ''' CustomerName starts as Nothing, unlike Number.
     ''' </summary>
     Public Property CustomerName As String

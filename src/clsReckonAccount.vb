@@ -526,6 +526,7 @@ Partial Public Class clsReckonAccount
                 .Append("                   <Country>" & XmlText(objInvoice.BillingAddress.Country) & "</Country>")
                 .Append("               </BillAddress>")
                 .Append("               <PONumber>" & XmlText(objInvoice.PONumber) & "</PONumber>")
+                If objInvoice.DueDate.HasValue Then .Append("               <DueDate>" & objInvoice.DueDate.Value.ToString("yyyy-MM-dd") & "</DueDate>")
                 .Append("               <Memo>" & XmlText(objInvoice.Memo) & "</Memo>")
                 'Many Sales tax countries/regions in the world (including Canada and Australia) actually include taxes inside the prices. You have to look at your prices and discern whether your prices are inclusive or exclusive.
                 '    For example, In Australia the prices are always inclusive of a 10% GST. So a $10 item is actually $9.09 + $.91 GST.

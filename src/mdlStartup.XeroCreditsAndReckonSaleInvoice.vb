@@ -425,7 +425,7 @@ Partial Module mdlStartup
 
                     invoice.Date = DateTime.Parse(CStr(rowHead("InvoiceDate")))
                     If dt.Columns.Contains("DueDate") Then
-                        invoice.Date = DateTime.Parse(CStr(rowHead("DueDate")))
+                        invoice.DueDate = DateTime.Parse(CStr(rowHead("DueDate")))
                     End If
                     If dt.Columns.Contains("CustomerReference") Then
                         invoice.PONumber = rowHead("CustomerReference").ToString

@@ -37,7 +37,7 @@ Public Class ReckonTests
         Dim dicRow As Dictionary(Of String, String)
         Select Case strType
             Case "22"
-                dicRow = Row("InvoiceName", "INV 1", "Customer", "Acme Corporation", "InvoiceDate", "05/03/2021",
+                dicRow = Row("InvoiceName", "INV 1", "Customer", "Acme Corporation", "InvoiceDate", "05/03/2021", "DueDate", "20/03/2021",
                              "Quantity", "2", "LineType", "CONSULT", "ItemName", "Consulting", "Value", "110", "TaxValue", "10", "TaxCode", "GST")
             Case "23", "24"
                 dicRow = Row("InvoiceName", "PO 7", "Supplier", "Bolt Supplies", "InvoiceDate", "05/03/2021", "DueDate", "20/03/2021",
@@ -62,6 +62,7 @@ Public Class ReckonTests
 
     <Theory>
     <InlineData("22", "InvoiceRet", "InvoiceLineRet/Amount", "100.00")>
+    <InlineData("22", "InvoiceRet", "DueDate", "2021-03-20")>
     <InlineData("23", "PurchaseOrderRet", "PurchaseOrderLineRet/CustomerRef/FullName", "Acme Corporation:Office Fitout")>
     <InlineData("24", "BillRet", "DueDate", "2021-03-20")>
     <InlineData("26", "TimeTrackingRet", "Duration", "PT0H90M0S")>
@@ -71,6 +72,7 @@ Public Class ReckonTests
         Dim xRet As XElement = Stored(objRun.Item2).Single()
         Assert.Equal(strRet, xRet.Name.LocalName)
         Assert.Equal(strExpected, xRet.XPathSelectElement(strPath).Value)
+        Assert.Equal("2021-03-05", xRet.Element("TxnDate").Value)
         If strType <> "26" Then Assert.Equal(If(strType = "22", "INV1", "PO7"), xRet.Element("RefNumber").Value)
     End Sub
 
