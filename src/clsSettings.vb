@@ -101,16 +101,6 @@ Public Class clsSettings
     Public MYOBDefaultItemCode As String = "M"
 #End Region
 
-    Public Sub New()
-        Try
-            ' Every instance subscribes, including those XmlSerializer creates while loading and
-            ' those saved to other paths. At exit each one writes itself to SettingsFile, in
-            ' subscription order.
-            AddHandler Windows.Forms.Application.ApplicationExit, AddressOf SaveSettings
-        Catch ex As Exception
-
-        End Try
-    End Sub
     Public Sub SaveSettings()
         Try
             Dim xs As System.Xml.Serialization.XmlSerializer
@@ -192,7 +182,7 @@ Public Class clsSettings
             ' A missing file yields defaults without writing them. Unlike the path overload,
             ' nothing is saved here.
             If _FileInfo.Exists Then
-                Using reader As New IO.FileStream(_FileInfo.FullName, IO.FileMode.Open)
+                Using reader As New IO.FileStream(_FileInfo.FullName, IO.FileMode.Open, IO.FileAccess.Read)
                     xs = New System.Xml.Serialization.XmlSerializer(GetType(clsSettings))
                     LoadSettings = CType(xs.Deserialize(reader), clsSettings)
                     reader.Close()
@@ -200,6 +190,9 @@ Public Class clsSettings
             Else
                 LoadSettings = New clsSettings
             End If
+            ' Only the settings read here write themselves to SettingsFile at exit, so defaults
+            ' after a failed read, or settings of another path, never replace the file.
+            AddHandler Windows.Forms.Application.ApplicationExit, AddressOf LoadSettings.SaveSettings
 
         Catch ex As Exception
 
@@ -219,7 +212,7 @@ Public Class clsSettings
 
             Dim xs As System.Xml.Serialization.XmlSerializer
             If _FileInfo.Exists Then
-                Using reader As New IO.FileStream(_FileInfo.FullName, IO.FileMode.Open)
+                Using reader As New IO.FileStream(_FileInfo.FullName, IO.FileMode.Open, IO.FileAccess.Read)
                     xs = New System.Xml.Serialization.XmlSerializer(GetType(clsSettings))
                     LoadSettings = CType(xs.Deserialize(reader), clsSettings)
                     reader.Close()

@@ -39,6 +39,15 @@ Public Class StartTests
         End Using
     End Sub
 
+    ''' <summary>Settings held open for reading elsewhere are still read, not replaced by defaults.</summary>
+    <Fact>
+    Public Sub Settings_AreReadFromAFileOpenForReading()
+        WriteSettings(Row("MYOBUserID", "Keep"))
+        Using fs As New FileStream(Path.Combine(ProgramDir, "settings.xml"), FileMode.Open, FileAccess.Read, FileShare.Read)
+            Assert.Equal("Keep", clsSettings.LoadSettings().MYOBUserID)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub Service_LogsStartAndStop()
         Dim strLogs As String = NewTempDir()
